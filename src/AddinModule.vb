@@ -214,8 +214,8 @@ resized:
             My.Application.ChangeCulture(LangCode)
             GlobalResources.InitGlobalResources()
             ' setting the correct language for the resources of this assembly
-            Dim componentResourceManager As ComponentModel.ComponentResourceManager = _
-                 New ComponentModel.ComponentResourceManager(Me.[GetType]())
+            Dim componentResourceManager As System.ComponentModel.ComponentResourceManager = _
+                 New System.ComponentModel.ComponentResourceManager(Me.[GetType]())
             'apply resources to the specified control
             componentResourceManager.ApplyResources(Me, "$this")
             MyRibbon.Invalidate()

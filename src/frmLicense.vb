@@ -256,7 +256,7 @@ Public Class frmLicense
 			Else
 				strTrialLeft = IIf(CurrLang = 0, "Noch " & CStr(LICInfos.intDaysLeft) & " Tag(e) Testzeit", CStr(LICInfos.intDaysLeft) & " day(s) evaluation time left")
 				' The expiry date is added only when it is set and does not start with "??".
-				If LICInfos.strExpires <> "" And Left(LICInfos.strExpires, 2) <> "??" Then
+				If LICInfos.strExpires <> "" And Strings.Left(LICInfos.strExpires, 2) <> "??" Then
 					strTrialLeft = strTrialLeft & vbCrLf & IIf(CurrLang = 0, " (Ablauf am ", " (Expires on ") & LICInfos.strExpires & ")"
 				End If
 			End If

@@ -88,6 +88,9 @@ Module modOBVATOSubs
     Public Const GW_OWNER As Integer = 4
 
     Private Const VK_CAPSLOCK As Integer = &H14S
+    Private Const VK_LBUTTON As Integer = &H1S
+    Private Const VK_RBUTTON As Integer = &H2S
+    Private Const VK_MBUTTON As Integer = &H4S
     Private Const VK_NUMLOCK As Integer = &H90S
     Private Const VK_SCROLL As Integer = &H91S
     Private Const KEYEVENTF_EXTENDEDKEY As Integer = &H1S
@@ -212,6 +215,10 @@ Module modOBVATOSubs
     Public gstrOffBitness As String = "/32 Bit"
     Public NativeIWin32 As NativeWindow = Nothing
     Public CurrLang As Integer = 0
+    Public Enum eLangID As Integer
+        de = 0
+        en = 1
+    End Enum
     Public LangCode As String = "de-DE"
     Public LangChanged As Boolean = False
     Public DoProto As Boolean = False
@@ -924,6 +931,38 @@ Module modOBVATOSubs
         Debug.Print("TranslateControls no longer supported, check your code...")
     End Sub
 
+    Public Sub SetFormOptics(ByVal aForm As Form, ByVal WithTitle As Boolean, ByVal aParent As Object)
+        ' Gives a form the common look of the add-in: the title is put before its own caption
+        ' (aParent is Nothing in every call)
+        On Error Resume Next
+        If WithTitle Then aForm.Text = txtTitel & " · " & aForm.Text
+    End Sub
+
+    Public Sub SwitchControlsLanguage(ByVal aControl As Control, ByVal objResources As System.ComponentModel.ComponentResourceManager, ByVal tt As ToolTip)
+        ' Applies the resources of the current UI language again to all child controls, by name
+        Dim strTip As String
+        On Error Resume Next
+        For Each aSubControl As Control In aControl.Controls
+            objResources.ApplyResources(aSubControl, aSubControl.Name)
+            strTip = objResources.GetString(aSubControl.Name & ".ToolTip")
+            If strTip IsNot Nothing Then tt.SetToolTip(aSubControl, strTip)
+            SwitchControlsLanguage(aSubControl, objResources, tt)
+        Next
+    End Sub
+
+    Public Sub SwitchRibbonLanguage(ByVal aRibbonCtrl As Object, ByVal objResources As System.ComponentModel.ComponentResourceManager)
+        ' The same for a ribbon control and its sub-controls; their names are the fields of the
+        ' add-in module that hold them (WithEvents fields start with "_")
+        On Error Resume Next
+        Dim objModule As Object = AddinModule.CurrentInstance
+        For Each fi As FieldInfo In objModule.GetType().GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+            If fi.GetValue(objModule) Is aRibbonCtrl Then objResources.ApplyResources(aRibbonCtrl, fi.Name.TrimStart("_"c))
+        Next
+        For Each aSubCtrl As Object In aRibbonCtrl.Controls
+            SwitchRibbonLanguage(aSubCtrl, objResources)
+        Next
+    End Sub
+
     Public Sub CenterControls(cMain As Control, cSub As Control)
         ' Sets the Top of cSub to vertically center of cMain
         On Error Resume Next
@@ -1072,7 +1111,7 @@ Module modOBVATOSubs
         End If
         If Not sLOG Is Nothing Then Call sLOG.Flush()
         If Not fsLOG Is Nothing Then Call fsLOG.Flush()
-        pid = Shell("explorer.exe " & Chr$(34) & strPath & Chr$(34), vbNormalFocus)
+        pid = Shell("explorer.exe " & Chr(34) & strPath & Chr(34), vbNormalFocus)
     End Sub
 
     Public Sub runURL(strURL As String, Optional ProcWinStyle As System.Diagnostics.ProcessWindowStyle = ProcessWindowStyle.Maximized, Optional WaitForExit As Boolean = False)
