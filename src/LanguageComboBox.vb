@@ -8,6 +8,7 @@ Public Class LanguageComboBox
     Public Sub New()
         DrawMode = DrawMode.OwnerDrawFixed
         DropDownStyle = ComboBoxStyle.DropDownList
+        ItemHeight = 18
         Items = New LanguageItems(MyBase.Items)
     End Sub
 
