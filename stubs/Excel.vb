@@ -251,12 +251,12 @@ Namespace Microsoft.Office.Interop.Excel
         Public IsArray As Boolean
         Public Locked As Boolean = True
         Public FormulaHidden As Boolean
-        Public ColorIndex As Object = XlColorIndex.xlColorIndexAutomatic
+        Public ColorIndex As Integer = XlColorIndex.xlColorIndexAutomatic
         Public Bold As Boolean
 
         Public ReadOnly Property IsBlank As Boolean
             Get
-                Return Value Is Nothing AndAlso Formula Is Nothing AndAlso Locked AndAlso Not FormulaHidden AndAlso Not Bold AndAlso CInt(ColorIndex) = XlColorIndex.xlColorIndexAutomatic
+                Return Value Is Nothing AndAlso Formula Is Nothing AndAlso Locked AndAlso Not FormulaHidden AndAlso Not Bold AndAlso ColorIndex = XlColorIndex.xlColorIndexAutomatic
             End Get
         End Property
     End Class
@@ -517,12 +517,17 @@ Namespace Microsoft.Office.Interop.Excel
         ''' the cell's value.</summary>
         Default Public Property Item(RowIndex As Object, Optional ColumnIndex As Object = Nothing) As Object
             Get
-                Return Offset(CInt(RowIndex) - 1, CInt(If(ColumnIndex, 1)) - 1)
+                Return CellAt(CInt(RowIndex), CInt(If(ColumnIndex, 1)))
             End Get
             Set(value As Object)
-                Offset(CInt(RowIndex) - 1, CInt(If(ColumnIndex, 1)) - 1).Value = value
+                CellAt(CInt(RowIndex), CInt(If(ColumnIndex, 1))).Value = value
             End Set
         End Property
+
+        Private Function CellAt(row As Integer, col As Integer) As Range
+            Dim r = AreaList(0).Top + row - 1, c = AreaList(0).Left + col - 1
+            Return New Range(Sheet, New List(Of Area) From {New Area(r, c, r, c)})
+        End Function
 
         Public Function Offset(Optional RowOffset As Object = 0, Optional ColumnOffset As Object = 0) As Range
             Dim a = AreaList(0)
@@ -681,7 +686,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Sub [Select]()
             Sheet.Selection = Me
-            Sheet.ActiveCell = New Range(Sheet, New List(Of Area) From {New Area(AreaList(0).Top, AreaList(0).Left, AreaList(0).Top, AreaList(0).Left)})
+            Sheet.ActiveCell = CellAt(1, 1)
         End Sub
 
         ''' <summary>Formula cells whose values are of the given kinds (1 numbers, 2 text, 4
@@ -747,7 +752,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Property ColorIndex As Object
             Get
-                Return If(Owner.FirstCell()?.ColorIndex, XlColorIndex.xlColorIndexAutomatic)
+                Return If(Owner.FirstCell()?.ColorIndex, CInt(XlColorIndex.xlColorIndexAutomatic))
             End Get
             Set(v As Object)
                 Owner.SetEach(Sub(c) c.ColorIndex = CInt(v))

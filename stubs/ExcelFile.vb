@@ -104,7 +104,7 @@ Namespace Microsoft.Office.Interop.Excel
                     Dim flags As New List(Of String)
                     If Not c.Locked Then flags.Add("unlocked")
                     If c.FormulaHidden Then flags.Add("hidden")
-                    If CInt(c.ColorIndex) <> XlColorIndex.xlColorIndexAutomatic Then flags.Add("color=" & CInt(c.ColorIndex))
+                    If c.ColorIndex <> XlColorIndex.xlColorIndexAutomatic Then flags.Add("color=" & c.ColorIndex)
                     If c.Bold Then flags.Add("bold")
                     Dim content = WriteValue(c.Value)
                     If c.Formula IsNot Nothing Then

@@ -1,7 +1,3 @@
-Imports System.Windows.Forms
-Imports Microsoft.Office.Interop
-Imports DordaNex
-
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
@@ -14,6 +10,7 @@ Public Class Host
 
     Public Const Book As String = "name Umsatz =Tabelle1!$B$2:$B$4
 name Satz =0.19
+name Leer =Tabelle1!$A$9
 sheet Tabelle1
 A1 'Artikel
 B1 'Netto
@@ -27,7 +24,7 @@ C4 =B4*1.19 -> 23.8
 B5 =SUM(Umsatz) -> 170
 D1 #2026-12-16#
 chart Diagramm 1
-series =SERIES(Tabelle1!$B$1,Tabelle1!$A$2:$A$4,Tabelle1!$B$2:$B$4,1)
+series =SERIES(Tabelle1!$B$1,Tabelle1!$A$2:$A$4,Mappe.xlsx!Umsatz,1)
 sheet Tabelle2
 A1 5
 "
@@ -36,7 +33,7 @@ A1 5
     Public ReadOnly Addin As AddinModule
     ''' <summary>The prompts of the message boxes that showed, in order.</summary>
     Public ReadOnly Shown As New List(Of String)
-    Private ReadOnly Answers As New Queue(Of Func(Of Form, Boolean))
+    Private ReadOnly Answers As New Queue(Of KeyValuePair(Of Type, Action(Of Form)))
     Private ReadOnly Handled As New HashSet(Of Form)
     Private WithEvents Watch As New Timer With {.Interval = 30}
 
@@ -83,11 +80,7 @@ A1 5
 
     ''' <summary>Answers the next dialog of type T that shows.</summary>
     Public Sub Answer(Of T As Form)(act As Action(Of T))
-        Answers.Enqueue(Function(f)
-                            If Not TypeOf f Is T Then Return False
-                            act(CType(f, T))
-                            Return True
-                        End Function)
+        Answers.Enqueue(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) act(CType(f, T))))
     End Sub
 
     ''' <summary>Answers the next message box with button n.</summary>
@@ -109,15 +102,27 @@ A1 5
     Private Sub Watch_Tick(sender As Object, e As EventArgs) Handles Watch.Tick
         For Each f In OpenForms()
             If Not Handled.Add(f) Then Continue For
+            ' Without a window manager no window is activated: the test does it.
+            f.GetType().GetMethod("OnActivated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {EventArgs.Empty})
             If TypeOf f Is frmMsgBoxEx OrElse f.GetType().Name = "MessageBoxForm" Then Note(f)
-            If Answers.Count > 0 AndAlso Answers.Peek()(f) Then
-                Answers.Dequeue()
+            ' The answer runs from the dialog's message loop, where the dialogs it opens are answered too.
+            Dim act As Action(Of Form) = Sub(x) x.Close()
+            If Answers.Count > 0 AndAlso Answers.Peek().Key.IsInstanceOfType(f) Then
+                act = Answers.Dequeue().Value
             ElseIf TypeOf f Is frmMsgBoxEx Then
-                CType(f, frmMsgBoxEx).btn1.PerformClick()
-            Else
-                f.Close()
+                act = Sub(x) CType(x, frmMsgBoxEx).btn1.PerformClick()
             End If
+            ' Without the caller's context, so that a culture the answer sets stays set.
+            Using Threading.ExecutionContext.SuppressFlow()
+                f.BeginInvoke(act, f)
+            End Using
         Next
+    End Sub
+
+    ''' <summary>Types the file's path into the file dialog and opens it.</summary>
+    Public Shared Sub ChooseFile(d As Form, path As String)
+        d.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+        d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
     End Sub
 
     Public Sub SelectCells(address As String)
