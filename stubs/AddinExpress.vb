@@ -318,7 +318,6 @@ Namespace AddinExpress.MSO
         ''' <summary>Office's part: unloads the add-in.</summary>
         Public Sub Disconnect()
             RaiseEvent AddinBeginShutdown(Me, EventArgs.Empty)
-            CType(HostApplication, Application).COMAddIns.RemoveAll(Function(a) a.Description = GetProgID())
         End Sub
 
         ''' <summary>The ribbon control with this id (from the XML, its qualifier dropped), dynamic

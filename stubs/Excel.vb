@@ -138,7 +138,6 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbooks
-        Implements IEnumerable
         Private ReadOnly App As Application
         Private ReadOnly List As New List(Of Workbook)
         Friend Active As Workbook
@@ -161,22 +160,18 @@ Namespace Microsoft.Office.Interop.Excel
             App.RaiseActivate(wb)
             Return wb
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     Public Class Workbook
-        Public ReadOnly Property Application As Application
+        Friend ReadOnly App As Application
         Public ReadOnly Property Name As String
         Public ReadOnly Property Sheets As Sheets
-        Public ReadOnly Property Names As New Names(Me)
+        Public ReadOnly Property Names As New Names
         Public Property ProtectStructure As Boolean
         Friend ActiveSheet As Worksheet
 
         Friend Sub New(app As Application, name As String)
-            Application = app
+            Me.App = app
             Me.Name = name
             Sheets = New Sheets(Me)
         End Sub
@@ -189,7 +184,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         ''' <summary>Excel asks its add-ins before it prints.</summary>
         Public Sub PrintOut()
-            Application.RaiseBeforePrint(Me)
+            App.RaiseBeforePrint(Me)
         End Sub
 
         Public Sub SaveAs(Filename As String)
@@ -271,7 +266,7 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Worksheet
         Private m_Name As String
-        Public ReadOnly Property Parent As Workbook
+        Friend ReadOnly Parent As Workbook
         Public Property ProtectContents As Boolean
         Friend ReadOnly CellMap As New Dictionary(Of Long, Cell)
         Friend ReadOnly Charts As New List(Of ChartObject)
@@ -307,9 +302,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property Columns(Optional Index As Object = Nothing) As Range
+        Public ReadOnly Property Columns(Index As Object) As Range
             Get
-                Return If(Index Is Nothing, Cells, Range(Index))
+                Return Range(Index)
             End Get
         End Property
 
@@ -336,17 +331,16 @@ Namespace Microsoft.Office.Interop.Excel
             If Parent.ActiveSheet Is Me Then Parent.ActiveSheet = Parent.Sheets.List(Math.Max(0, ix - 1))
         End Sub
 
-        Public Sub Protect(Optional Password As Object = Nothing, Optional DrawingObjects As Object = True, Optional Contents As Object = True, Optional Scenarios As Object = True)
+        Public Sub Protect(Optional DrawingObjects As Object = True, Optional Contents As Object = True, Optional Scenarios As Object = True)
             ProtectContents = CBool(Contents)
         End Sub
 
-        Public Sub Unprotect(Optional Password As Object = Nothing)
+        Public Sub Unprotect()
             ProtectContents = False
         End Sub
 
-        Public Function ChartObjects(Optional Index As Object = Nothing) As Object
-            If Index Is Nothing Then Return Charts
-            Return Charts(CInt(Index) - 1)
+        Public Function ChartObjects() As Object
+            Return Charts
         End Function
 
         ''' <summary>A formula cell that its own precedents lead back to, or Nothing.</summary>
@@ -770,12 +764,7 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Names
-        Private ReadOnly Book As Workbook
         Friend ReadOnly List As New List(Of Name)
-
-        Friend Sub New(book As Workbook)
-            Me.Book = book
-        End Sub
 
         Public ReadOnly Property Count As Integer
             Get
@@ -784,7 +773,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         ''' <summary>By number from 1, or by name.</summary>
-        Public Function Item(Optional Index As Object = Nothing, Optional IndexLocal As Object = Nothing) As Name
+        Public Function Item(Index As Object) As Name
             If TypeOf Index Is String Then Return List.First(Function(n) String.Equals(n.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
             Return List(CInt(Index) - 1)
         End Function
@@ -813,16 +802,16 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class ChartObject
         Public ReadOnly Property Name As String
-        Public ReadOnly Property Parent As Worksheet
         Public ReadOnly Property Chart As New Chart
+        Private ReadOnly Sheet As Worksheet
 
         Friend Sub New(sheet As Worksheet, name As String)
-            Parent = sheet
+            Me.Sheet = sheet
             Me.Name = name
         End Sub
 
         Public Sub [Select]()
-            Parent.Selection = Me
+            Sheet.Selection = Me
         End Sub
     End Class
 
