@@ -231,6 +231,7 @@ Public Class JobTests
     Public Sub LicenceIsMissingAndAnyFileIsRefused()
         Using h As New Host
             Assert.Equal(-1, LICInfos.intLicType)
+            Assert.StartsWith("Lizenzdatei nicht gefunden", h.Shown(0))
             Dim lic = IO.Path.Combine(IO.Path.GetTempPath(), "OBVATO_FORMELTOOLS.lic")
             IO.File.WriteAllText(lic, "Lizenz = 1")
             Dim state As String = Nothing
