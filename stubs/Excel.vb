@@ -449,11 +449,11 @@ Namespace Microsoft.Office.Interop.Excel
             Next
         End Function
 
-        Private Function First() As Cell
+        Friend Function First() As Cell
             Return Sheet.GetCell(AreaList(0).Top, AreaList(0).Left, False)
         End Function
 
-        Private Sub ForEachCell(action As Action(Of Cell))
+        Friend Sub ForEachCell(action As Action(Of Cell))
             For Each k In CellKeys()
                 Dim c = Sheet.GetCell(k.Row, k.Col, True)
                 action(c)
@@ -658,14 +658,6 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Friend Function FirstCell() As Cell
-            Return First()
-        End Function
-
-        Friend Sub SetEach(action As Action(Of Cell))
-            ForEachCell(action)
-        End Sub
-
         Public ReadOnly Property Address(Optional RowAbsolute As Object = True, Optional ColumnAbsolute As Object = True) As String
             Get
                 Dim c = If(CBool(ColumnAbsolute), "$", "")
@@ -746,19 +738,19 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Property ColorIndex As Object
             Get
-                Return If(Owner.FirstCell()?.ColorIndex, CInt(XlColorIndex.xlColorIndexAutomatic))
+                Return If(Owner.First()?.ColorIndex, CInt(XlColorIndex.xlColorIndexAutomatic))
             End Get
             Set(v As Object)
-                Owner.SetEach(Sub(c) c.ColorIndex = CInt(v))
+                Owner.ForEachCell(Sub(c) c.ColorIndex = CInt(v))
             End Set
         End Property
 
         Public Property Bold As Object
             Get
-                Return If(Owner.FirstCell()?.Bold, False)
+                Return If(Owner.First()?.Bold, False)
             End Get
             Set(v As Object)
-                Owner.SetEach(Sub(c) c.Bold = CBool(v))
+                Owner.ForEachCell(Sub(c) c.Bold = CBool(v))
             End Set
         End Property
     End Class
