@@ -67,6 +67,9 @@ Public Class frmMain
 
         SetFormOptics(Me, True, Nothing)
         lblStatus.Text = ""
+        ' btnDone closes the form itself (Me.Close). Setting it as CancelButton gave it
+        ' DialogResult.Cancel, which would close the dialog even when btnDone_Click keeps it open.
+        btnDone.DialogResult = DialogResult.None
 
         ' Mit Mwst-Sätzen füllen
         With lstMwstSaetze
@@ -105,8 +108,9 @@ Public Class frmMain
 
         On Error Resume Next
 
-        ' Show or Hide Crossreferences Register
-        ShowHideTabPage(regMain, pgCrossRef, e.TabPage Is pgCrossRef, 2)
+        ' Show or Hide Crossreferences Register, once the new page is selected: removing the
+        ' page that is still selected breaks the TabControl.
+        BeginInvoke(New MethodInvoker(Sub() ShowHideTabPage(regMain, pgCrossRef, e.TabPage Is pgCrossRef, 2)))
     End Sub
 
     Private Sub regMain_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove, regMain.MouseMove, pgMwst.MouseMove, pgNameRef.MouseMove, pgCrossRef.MouseMove, pgOptions.MouseMove
@@ -141,9 +145,9 @@ Public Class frmMain
                                    {"Speichern", "Verwerfen", "Abbrechen"},
                                    eIcons.vbExclamation, 1, 3, False, "", "", "", -1, -1, 0, Nothing)
             If intMBResult = 3 Then ' Abbrechen
-                ' btnDone carries DialogResult.Cancel, which would close the form by itself.
-                ' Resetting it to None keeps the dialog open. The button numbers follow the order
-                ' of the texts passed in: 1 is save and 3 is cancel.
+                ' btnDone has no DialogResult of its own (see Load), so leaving here without
+                ' Me.Close() keeps the dialog open. The button numbers follow the order of the
+                ' texts passed in: 1 is save and 3 is cancel.
                 Me.DialogResult = DialogResult.None
                 Exit Sub
             ElseIf intMBResult = 1 Then
@@ -979,8 +983,8 @@ istImmerNochWas:
     Private Sub btnGoBack_Click(sender As System.Object, e As System.EventArgs) Handles btnGoBack.Click
         On Error Resume Next
         ShowHideTabPage(regMain, pgNameRef, True, 1)
-        ShowHideTabPage(regMain, pgCrossRef, False, 2)
         regMain.SelectedTab = pgNameRef
+        ShowHideTabPage(regMain, pgCrossRef, False, 2)
         lvNamesRef.Focus()
     End Sub
 

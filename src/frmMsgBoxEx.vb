@@ -11,6 +11,14 @@ Public Class frmMsgBoxEx
         tmrAutoClose.Enabled = (tmrAutoClose.Interval >= 1000)
     End Sub
 
+    Private Sub lblPrompt_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblPrompt.TextChanged
+        ' Die Höhe folgt sofort dem auf MaximumSize.Width umbrochenen Text, denn MsgBoxEx ordnet
+        ' Checkbox und Buttons danach an (Mono umbricht ein AutoSize-Label nicht selbst).
+        Dim sz As Size = TextRenderer.MeasureText(lblPrompt.Text, lblPrompt.Font, New Size(lblPrompt.MaximumSize.Width, Integer.MaxValue), TextFormatFlags.WordBreak)
+        lblPrompt.AutoSize = False
+        lblPrompt.Size = New Size(sz.Width, Math.Max(sz.Height, lblPrompt.MinimumSize.Height))
+    End Sub
+
     Private Sub btnX_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn1.Click, btn2.Click, btn3.Click, btn4.Click
         Me.Tag = CInt(Mid(CType(sender, Button).Name, 4)) + IIf(cbDontShow.Checked, 256, 0)
         Me.Close()

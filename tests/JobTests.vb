@@ -126,10 +126,12 @@ Public Class JobTests
                                      names.Add(h.App.Selection.Address)
                                      f.btnRef.PerformClick()
                                      refs.AddRange(f.lvCrossRef.Items.Cast(Of ListViewItem).Select(Function(x) x.SubItems(2).Text & ":" & x.SubItems(3).Text))
+                                     f.btnGoBack.PerformClick()
+                                     names.Add(String.Join("|", f.regMain.TabPages.Cast(Of TabPage).Select(Function(p) p.Name & ":" & p.Visible)) & ":" & f.Visible)
                                      f.Close()
                                  End Sub)
             h.Addin.ClickControl("rbtnNamensRef")
-            Assert.Equal({"Leer:Tabelle1|Satz:./.|Umsatz:Tabelle1", "./.:Satz|Tabelle1:Leer|Tabelle1:Umsatz", "Wert:Satz|Zelle/Bereich:Leer|Zelle/Bereich:Umsatz", "$B$2:$B$4"}, names)
+            Assert.Equal({"Leer:Tabelle1|Satz:./.|Umsatz:Tabelle1", "./.:Satz|Tabelle1:Leer|Tabelle1:Umsatz", "Wert:Satz|Zelle/Bereich:Leer|Zelle/Bereich:Umsatz", "$B$2:$B$4", "pgNameRef:True:True"}, names)
             Assert.Equal({"B5:Formel", "Diagramm 1:Diagramm"}, refs)
         End Using
     End Sub
@@ -140,6 +142,8 @@ Public Class JobTests
             Dim lists As New List(Of String)
             h.Answer(Of frmMain)(Sub(f)
                                      Dim list = Function() String.Join("|", f.lstMwstSaetze.Items.Cast(Of Object))
+                                     Dim closed = 0
+                                     AddHandler f.FormClosed, Sub() closed += 1
                                      f.regMain.SelectedTab = f.pgMwst
                                      h.Type("6.5")
                                      f.btnMwstAdd.PerformClick()
@@ -164,13 +168,19 @@ Public Class JobTests
                                      f.btnDelList.PerformClick()
                                      f.btnSaveMwstSettings.PerformClick()
                                      lists.Add(list())
+                                     h.Press(3)
+                                     f.btnDone.PerformClick()
+                                     h.Press(1)
+                                     f.btnDone.PerformClick()
+                                     lists.Add("closed " & closed)
                                      h.Press(2)
                                      f.btnDone.PerformClick()
                                  End Sub)
             h.Addin.ClickControl("rbtnOptions")
-            Assert.Equal({"19%|16%|7%|6,5%", "6,5%|7%|16%|19%", "19%|7%|6,5%", "20%|12%|10%", "8%|6,5%|3,8%|2,5%|2%", "19%|16%|7%", ""}, lists)
+            Assert.Equal({"19%|16%|7%|6,5%", "6,5%|7%|16%|19%", "19%|7%|6,5%", "20%|12%|10%", "8%|6,5%|3,8%|2,5%|2%", "19%|16%|7%", "", "closed 0"}, lists)
             Assert.Equal("19%|7%|6,5%", GetSetting("DranoNia", "XlWFormelTools", "MwstSaetze"))
-            Assert.Equal({String.Format(R.ErrorVATRateExists, "19%"), R.ErrorNoVATRates, "Einstellungen wurden geändert - Änderungen speichern?"}, h.Shown.Skip(1))
+            Dim question = "Einstellungen wurden geändert - Änderungen speichern?"
+            Assert.Equal({String.Format(R.ErrorVATRateExists, "19%"), R.ErrorNoVATRates, question, question, R.ErrorNoVATRates, question}, h.Shown.Skip(1))
             Assert.Equal("19%", h.Addin.LabelOf("rpuMwst"))
         End Using
     End Sub

@@ -16,7 +16,14 @@ Public Class RuleTests
             h.Addin.ClickControl("rbtnNettoBrutto")
             Assert.Equal(100.0, h.Cell("B2").Value)
             h.SelectCells("A2:B2")
+            Dim wrapped As Integer, height As Integer
+            h.Answer(Of frmMsgBoxEx)(Sub(f)
+                                         wrapped = TextRenderer.MeasureText(f.lblPrompt.Text, f.lblPrompt.Font, New Drawing.Size(352, Integer.MaxValue), TextFormatFlags.WordBreak).Height
+                                         height = f.lblPrompt.Height
+                                         f.btn1.PerformClick()
+                                     End Sub)
             h.Addin.ClickControl("rbtnNettoBrutto")
+            Assert.Equal(wrapped, height)
             Assert.Equal({R.ErrorCellEditing, R.ErrorFormularResultsMultiSelect}, h.Shown.Skip(1).Take(2))
             Assert.StartsWith(R.ErrorBNNBConvert.Substring(0, R.ErrorBNNBConvert.IndexOf("{")), h.Shown(3))
         End Using
