@@ -1,6 +1,6 @@
-' The example host: does Excel's and Office's part for the add-in, and no more. It opens the
-' workbook file named on the command line in the Excel stand-in, creates the real
-' DordaNex.AddinModule, connects it, and reads commands from standard input until quit.
+' The example host: does Excel's and Office's part for the add-in, and no more. As Excel does, it
+' creates and connects the real DordaNex.AddinModule first, then opens the workbook file named on
+' the command line in the Excel stand-in, and reads commands from standard input until quit.
 Imports Microsoft.Office.Interop
 
 Module Program
@@ -24,9 +24,9 @@ Module Program
             Environment.Exit(2)
         End If
         Dim app As New Excel.Application
-        Dim wb = app.Workbooks.Open(IO.Path.GetFullPath(args(0)))
         Dim addin As New DordaNex.AddinModule
         addin.Connect(app)
+        Dim wb = app.Workbooks.Open(IO.Path.GetFullPath(args(0)))
         Console.WriteLine("Opened " & wb.Name & " and connected the add-in. Type help for the commands.")
         Do
             Console.Write("> ")

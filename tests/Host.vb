@@ -50,9 +50,9 @@ A1 5
         Next
         Dim file = IO.Path.GetTempFileName()
         IO.File.WriteAllText(file, workbook)
-        App.Workbooks.Open(file)
         Addin = New AddinModule
         Addin.Connect(App)
+        App.Workbooks.Open(file)
         ' The licence check runs on its own thread and says that no licence file was found.
         Dim until = Now.AddSeconds(20)
         While Addin.bgwInitLICCheck.IsBusy AndAlso Now < until
