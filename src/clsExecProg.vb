@@ -143,6 +143,8 @@ Public Class clsExecProg
             .ErrorDialog = True
         End With
 
+        ' The process object of an earlier start is released first.
+        If Not (prc Is Nothing) Then prc.Dispose() : prc = Nothing
         prc = Process.Start(pStartInfo)
 
         If (Err.Number) Then
@@ -158,8 +160,9 @@ Public Class clsExecProg
             If WaitForExit Then
                 If DoProto Then WriteLOG("EP: WaitForExit...", False)
                 ' Polls every 5 ms and pumps messages so the user interface keeps responding while
-                ' waiting.
-                While prc.HasExited = False
+                ' waiting. Without a process object (a document handed to a program that was already
+                ' running) there is nothing to wait for.
+                While prc IsNot Nothing AndAlso prc.HasExited = False
                     DoEvents()
                     Threading.Thread.Sleep(5)
                 End While

@@ -61,11 +61,11 @@ Module modOBVATOSubs
         Dim Bottom As Integer
     End Structure
     Private Declare Function GetSystemMenu Lib "user32" _
-       (ByVal hwnd As Long, ByVal bRevert As Long) As Long
+       (ByVal hwnd As IntPtr, ByVal bRevert As Integer) As IntPtr
     Private Declare Function EnableMenuItem Lib "user32" ( _
-     ByVal hMenu As Long, _
-     ByVal wIDEnableItem As Long, _
-     ByVal wEnable As Long) As Long
+     ByVal hMenu As IntPtr, _
+     ByVal wIDEnableItem As Integer, _
+     ByVal wEnable As Integer) As Integer
     Public Declare Function GetForegroundWindow Lib "user32" Alias "GetForegroundWindow" () As IntPtr
     Public Declare Function SetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (hwnd As IntPtr) As IntPtr
     Public Declare Function SetWindowPos Lib "user32" (hwnd As IntPtr, hWndInsertAfter As IntPtr, X As Integer, Y As Integer, cx As Integer, cy As Integer, wFlags As Integer) As Integer
@@ -75,7 +75,7 @@ Module modOBVATOSubs
     Public Declare Function SetFocus Lib "user32.dll" (hWnd As IntPtr) As IntPtr
     Public Declare Function UpdateWindow Lib "user32" (hWnd As IntPtr) As IntPtr
     Public Declare Function SetParent Lib "user32" (hWndChild As IntPtr, hWndNewParent As IntPtr) As Integer
-    Public Declare Function ShowWindow Lib "user32" (hwnd As IntPtr, nCmdShow As Long) As Integer
+    Public Declare Function ShowWindow Lib "user32" (hwnd As IntPtr, nCmdShow As Integer) As Integer
 
     Public gobjApplication As Object
     Public gobjAssy As Assembly
@@ -240,7 +240,7 @@ Module modOBVATOSubs
         Dim X As Integer
         Dim Y As Integer
     End Structure
-    Public Declare Function GetCursorPos Lib "user32" (ByVal lpPoint As POINTAPI) As Integer
+    Public Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As POINTAPI) As Integer
 
     Public Declare Function PlaySound Lib "winmm.dll" Alias "PlaySoundA" (ByVal lpszName As String, ByVal hModule As Integer, ByVal dwFlags As Integer) As Integer
 
@@ -248,7 +248,7 @@ Module modOBVATOSubs
 
     Public Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hWnd As IntPtr, ByVal nIndex As Integer) As Integer
 
-    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Long) As Integer
+    Private Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Integer) As Integer
 
     Public Declare Function SetTimer Lib "user32" (ByVal hWnd As IntPtr, ByVal nIDEvent As Integer, ByVal uElapse As Integer, ByVal lpTimer As dSchedMouseclickTimerProc) As Integer
     Public Declare Function KillTimer Lib "user32" (ByVal hWnd As IntPtr, ByVal nIDEvent As Integer) As Integer
@@ -259,7 +259,7 @@ Module modOBVATOSubs
         If ShowIt Then
             For Each aTabPg In InvisibleTabPages
                 If aTabPg Is tabPg Then
-                    If Idx >= tabCtrl.TabPages.Count - 1 Then
+                    If Idx >= tabCtrl.TabPages.Count Then
                         tabCtrl.TabPages.Add(aTabPg)
                     Else
                         tabCtrl.TabPages.Insert(Idx, aTabPg)
@@ -353,7 +353,7 @@ Module modOBVATOSubs
                             Optional sOperation As String = "open", Optional Owner As Integer = 0) As Boolean
         Dim lErrorCode As Long
         Dim lReturn As Long
-        Dim sErrorMessage As Long
+        Dim sErrorMessage As String
         On Error Resume Next
         ' Handle using ShellExecute
         ' -------------------------
@@ -782,15 +782,15 @@ Module modOBVATOSubs
     Public Function KillNulls(aStr As String, Where As eKillNulls) As String
         ' Removes leading and/or ending Nulls from a string
         On Error Resume Next
-        If Not aStr.Contains(0) Then Return aStr
-        If Where = eKillNulls.KillAll Then Return (Replace(aStr, 0, ""))
+        If Not aStr.Contains(vbNullChar) Then Return aStr
+        If Where = eKillNulls.KillAll Then Return (Replace(aStr, vbNullChar, ""))
         If Where = eKillNulls.KillAtStart Or Where = eKillNulls.KillAtStartEnd Then
-            While aStr.StartsWith(0)
+            While aStr.StartsWith(vbNullChar, StringComparison.Ordinal)
                 aStr = Mid(aStr, 2)
             End While
         End If
         If Where = eKillNulls.KillAtEnd Or Where = eKillNulls.KillAtStartEnd Then
-            While aStr.EndsWith(0)
+            While aStr.EndsWith(vbNullChar, StringComparison.Ordinal)
                 aStr = Left(aStr, Len(aStr) - 1)
             End While
         End If
@@ -1132,7 +1132,7 @@ Module modOBVATOSubs
             VB.MsgBox("Fehler beim Aufruf von '" & strURL & "': " & VB.Err.Description, MsgBoxStyle.Exclamation, txtTitel)
         Else
             If WaitForExit Then
-                While Not p.HasExited
+                While p IsNot Nothing AndAlso Not p.HasExited
                     DoEvents()
                 End While
 
@@ -1370,7 +1370,7 @@ Module modOBVATOSubs
 
     Public Sub DisableCloseButton(ByVal aForm As System.Windows.Forms.Form)
         ' Deaktiviert den Schließen-Button und das Kreuz Icon oben rechts   
-        EnableMenuItem(GetSystemMenu(CType(aForm.Handle, Long), False), SC_CLOSE, MF_GRAYED)
+        EnableMenuItem(GetSystemMenu(aForm.Handle, False), SC_CLOSE, MF_GRAYED)
     End Sub
 
     Public Function QuickSortStrings(ByVal arrStrings() As String, ByVal Low As Integer, ByVal High As Integer) As Boolean
@@ -1613,7 +1613,7 @@ Module modOBVATOSubs
     End Function
 
     Public Function Encrypt(ByVal strText As String, ByVal strEncrKey As String) As String
-        ' Does encrypt an given string via given key
+        ' Does encrypt an given string via given key; Nothing when that fails
         Dim byKey() As Byte = {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0} ' Nur 8 Zeichen erlaubt!!!
         If (strText & "") = "" Then Return ""
         Try
@@ -1627,12 +1627,12 @@ Module modOBVATOSubs
             csStream.FlushFinalBlock()
             Encrypt = Convert.ToBase64String(objMemStrm.ToArray())
         Catch ex As Exception
-            Encrypt = ex.Message
+            Encrypt = Nothing
         End Try
     End Function
 
     Public Function Decrypt(ByVal strText As String, ByVal sDecrKey As String) As String
-        ' Does decrypt an given string via given key
+        ' Does decrypt an given string via given key; Nothing when that fails
         Dim byKey() As Byte = {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0}
         Dim byTemp(Len(strText)) As Byte
         Dim strDestinStr As System.Text.Encoding
@@ -1652,7 +1652,7 @@ Module modOBVATOSubs
             strDestinStr = System.Text.Encoding.UTF8
             Decrypt = strDestinStr.GetString(objMemoryStream.ToArray())
         Catch ex As Exception
-            Decrypt = ex.Message
+            Decrypt = Nothing
         End Try
     End Function
 
@@ -1748,10 +1748,9 @@ Module modOBVATOSubs
         End Try
     End Function
     Public Sub SaveArrayList(strFName As String, ByRef list As ArrayList)
-        ' Save ArrayList in file strFName
+        ' Save ArrayList in file strFName; an error is passed on to the caller
+        Dim sw As StreamWriter = Nothing
         Try
-            Dim sw As StreamWriter
-
             sw = New StreamWriter(strFName, False, System.Text.Encoding.Unicode)
             Dim li As String
 
@@ -1763,6 +1762,8 @@ Module modOBVATOSubs
 
         Catch ex As Exception
             Debug.Write(ex.ToString, "SaveArrayList")
+            If sw IsNot Nothing Then sw.Close()
+            Throw
         End Try
     End Sub
     Public Function IsDirWriteable(strPath As String) As Boolean
@@ -1871,8 +1872,8 @@ Module modOBVATOSubs
         Dim Jahresanfang, Silvestertag As Date
         Dim OffsetDay As Integer
         Dim RangeDays(1) As Date
-        Jahresanfang = "1-1-" & Year
-        Silvestertag = "31-12-" & Year
+        Jahresanfang = New Date(Year, 1, 1)
+        Silvestertag = New Date(Year, 12, 31)
         Select Case WeekNumber
             Case 53
                 If (Jahresanfang.DayOfWeek <> DayOfWeek.Thursday And Silvestertag.DayOfWeek <> DayOfWeek.Thursday) Then
@@ -1943,7 +1944,7 @@ Module modOBVATOSubs
 
     Function VarPtr(ByVal o As Object) As IntPtr
         Dim obj As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
-        Dim ptr As Integer = obj.AddrOfPinnedObject.ToInt32
+        Dim ptr As IntPtr = obj.AddrOfPinnedObject
         obj.Free()
         Return ptr
     End Function
@@ -2089,7 +2090,7 @@ Module modOBVATOSubs
                 End If
             End If
         End Try
-        Return Found
+        Return Found And bSwitched
     End Function
 
     Public Function LeftButton() As Boolean
@@ -2103,7 +2104,7 @@ Module modOBVATOSubs
     Public Function MiddleButton() As Boolean
         Return (GetAsyncKeyState(VK_MBUTTON) And &H8000) <> 0
     End Function
-    Public Sub SchedMouseclickTimerProc()
+    Public Sub SchedMouseclickTimerProc(hWnd As IntPtr, uMsg As Integer, idEvent As IntPtr, dwTime As Integer)
         KillTimer(hWndTimer, idTimer)
         RightClick()
     End Sub
@@ -2111,7 +2112,7 @@ Module modOBVATOSubs
     Public Sub SchedMouseClick(hWnd As IntPtr)
         hWndTimer = hWnd
         SetTimer(hWndTimer, idTimer, VK_CAPSLOCK _
-         , AddressOf SchedMouseclickTimerProc)
+         , SchedMouseclickTimer)
     End Sub
     Public Function GetCurrentX() As Integer
         Dim P As POINTAPI
@@ -2191,7 +2192,9 @@ Module modOBVATOSubs
         ' Releases the right mouse button.
         mouse_event(MOUSEEVENTF_RIGHTUP, 0, 0, 0, 0)
     End Sub
-    Public Delegate Sub dSchedMouseclickTimerProc()
+    Public Delegate Sub dSchedMouseclickTimerProc(hWnd As IntPtr, uMsg As Integer, idEvent As IntPtr, dwTime As Integer)
+    ' Held here, so that the callback lives as long as the timer that calls it
+    Private ReadOnly SchedMouseclickTimer As dSchedMouseclickTimerProc = AddressOf SchedMouseclickTimerProc
 
     Public hWndTimer As IntPtr
     Private Const idTimer As Integer = 777
