@@ -503,7 +503,7 @@ Weiter:
                 .Cells(intX, 1) = rngK.Address(False, False)
                 ' The leading space stores the formula as text, so Excel does not evaluate it on
                 ' the list sheet.
-                .Cells(intX, 2) = " " & rngK.Formula
+                .Cells(intX, 2) = " " & IIf(English, rngK.Formula, rngK.FormulaLocal)
                 .Cells(intX, 3) = rngK.Value
             End With
             intX = intX + 1
@@ -576,10 +576,10 @@ Weiter:
             For Each rngU In wksC.UsedRange
                 If Left(rngU.Formula, 1) <> "=" Then GoTo NextR
                 Err.Clear()
-                ' A row is written only when the cell's precedent range has exactly the cell's own
-                ' address. Err was cleared just before so that a failed Precedents call starts
-                ' from a clean state.
-                If rngU.Address <> rngU.Precedents.Address Then GoTo NextR
+                ' A row is written only when the cell is among its own precedents, directly or
+                ' through other cells (A1 =B1 with B1 =A1). A cell without precedents makes the
+                ' Precedents call fail, and Resume Next then goes on to the GoTo.
+                If .Intersect(rngU, rngU.Precedents) Is Nothing Then GoTo NextR
 
                 wksN.Range(strAct).Offset(sngRow, 0).Value = rngU.Address(False, False)
                 If English Then
@@ -737,8 +737,8 @@ NextR:
         varMwst = Split(sglMwst, "|")
 
         rpuT = TryCast(sender, ADXRibbonMenu)
-        ' Each rebuild resets the menu caption to the first stored rate.
-        rpuT.Caption = varMwst(0)
+        ' Each rebuild shows the current rate as the menu caption.
+        rpuT.Caption = CurrMwst
 
         For intMwst = 0 To UBound(varMwst)
             rbtnT = New ADXRibbonButton

@@ -100,21 +100,24 @@ Module modXlWFormelTools
                     End If
                 End If
             End If
+            ' From here a rate that is not a number, or a failing cell, stops and shows
+            ' ErrConvert; cells already converted keep their new values.
+            On Error GoTo ErrConvert
             ' The rate arrives as text like "19%", so 19% becomes 0.19; CSng parses with the
             ' current culture, which is why the separator is normalised above.
             decMwSt = CSng(strTmp) / 100
 
-            ' From here a failing cell stops the loop and shows ErrConvert; cells already
-            ' converted keep their new values.
-            On Error GoTo ErrConvert
             If strMode = "BruttoNetto" Then
                 For Each objCell In .Selection
+                    ' Empty cells stay empty.
+                    If objCell.Value Is Nothing Then Continue For
                     ' Gross to net at 19%: 119 / 1.19 = 100.
                     decNetto = objCell.Value / (1 + decMwSt)
                     objCell.Value = decNetto
                 Next
             ElseIf strMode = "NettoBrutto" Then
                 For Each objCell In .Selection
+                    If objCell.Value Is Nothing Then Continue For
                     ' Net to gross at 19%: 100 * 1.19 = 119.
                     decBrutto = objCell.Value * (1 + decMwSt)
                     objCell.Value = decBrutto

@@ -341,7 +341,7 @@ Public Class frmMain
 
             For x = 0 To UBound(arrMwst)
                 ' CDbl drops the padding again, so 7 comes back as "7%".
-                .Items.Add(CDbl(arrMwst(x)) & "%")
+                .Items.Add(If(IsNumeric(arrMwst(x)), CDbl(arrMwst(x)), arrMwst(x)) & "%")
             Next x
 
             .SelectedIndex = 0
@@ -533,7 +533,9 @@ Public Class frmMain
                         ' This branch handles an unquoted reference. For example,
                         ' =Sheet1!$B$2:$C$5 gives the sheet "Sheet1" and the address "B2:C5".
                         strTemp = Mid(strTemp, 2)
-                        ' Zelle/Bereich und Tabellenblatt
+                        ' Zelle/Bereich und Tabellenblatt; without "!" (a formula, an array or a
+                        ' logical value) there is no sheet.
+                        strSheet = "./."
                         strSheet = Strings.Left(strTemp, InStr(strTemp, "!") - 1)
 
                         strAddress = Mid(strTemp, InStr(strTemp, "!") + 1)
@@ -922,7 +924,7 @@ istWas:
                         Exit For
                     End If
 
-                    If arrNamesList(lNameInx).strObject = "Wert" Then GoTo istImmerNochWas
+                    If arrNamesList(lNameInx).strObject = IIf(CurrLang = eLangID.de, "Wert", "Value") Then GoTo istImmerNochWas
 
                     ' gefunden! Über die Serie selber mal sehen!
 

@@ -311,7 +311,7 @@ Public Module modMsgBoxExInpBoxEx
                 .tmrAutoClose.Interval = TimeOutSeconds * 1000
             End If
             'Fenchen fast immer modal ausgeben, da ADE es so will...
-            If ParentHandle <> 0 Then
+            If ParentHandle Is Nothing Then
                 .ShowDialog()
             Else
                 .ShowDialog(ParentHandle)

@@ -43,11 +43,12 @@ Public Class ucCommonOptions
             m_HideLanguageSettings = value
             If value = True Then
                 grpLanguage.Enabled = False
-                ' The language group stays visible but is disabled, and grpProto moves onto its
-                ' place.
+                ' The language group is hidden and disabled, and grpProto moves onto its place.
+                grpLanguage.Visible = False
                 grpProto.Location = grpLanguage.Location
             Else
                 grpLanguage.Enabled = True
+                grpLanguage.Visible = True
             End If
             DoEvents()
         End Set
@@ -168,7 +169,8 @@ Public Class ucCommonOptions
         CurrLang = CInt(aSetting)
         lblLanguageTXT.Enabled = True
         lblLanguageTXT.ForeColor = IIf(lblLanguageTXT.Enabled = True, Color.Black, Color.LightGray)
-        clLanguage.Enabled = True
+        ' Without language folders (X = 0) only the fallback is listed, and the list stays disabled.
+        clLanguage.Enabled = (X > 0)
         clLanguage.ForeColor = IIf(clLanguage.Enabled = True, Color.Black, Color.LightGray)
         aSetting = GetSetting("DranoNia", "XlWFormelTools", "DoProto", "0")
         ' A missing setting or any value other than "1" leaves logging off.
@@ -269,6 +271,8 @@ Public Class ucCommonOptions
 
         On Error Resume Next
 
+        ' Fails when the host application is missing or not running.
+        aAddIn = gobjApplication.COMAddIns
         If Err.Number <> 0 Then
             Beep()
             MsgBox(GetApplicationName() & IIf(CurrLang = 0, " nicht gefunden...", " not running..."), MsgBoxStyle.Exclamation, txtTitel)

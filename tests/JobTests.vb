@@ -38,6 +38,8 @@ Public Class JobTests
             Assert.Equal({"19%", "16%", "7%", Nothing, R.Other}, items.Select(Function(i) i.Caption))
             h.Addin.ClickControl("rbtnMwst_1")
             Assert.Equal("16%", h.Addin.LabelOf("rpuMwst"))
+            h.Addin.OpenMenu("rpuMwst")
+            Assert.Equal("16%", h.Addin.LabelOf("rpuMwst"))
             h.Type("5.5")
             h.Addin.ClickControl("rbtnMwstAnderer")
             Assert.Equal("5,5%", h.Addin.LabelOf("rpuMwst"))
@@ -55,6 +57,14 @@ Public Class JobTests
             Assert.Equal({119.0, 59.5}, {h.Cell("B2").Value, h.Cell("B3").Value})
             h.Addin.ClickControl("rbtnBruttoNetto")
             Assert.Equal({100.0, 50.0}, {h.Cell("B2").Value, h.Cell("B3").Value})
+            h.SelectCells("A3:B3")
+            h.Addin.ClickControl("rbtnNettoBrutto")
+            Assert.Equal({Nothing, 59.5}, {h.Cell("A3").Value, h.Cell("B3").Value})
+            h.Addin.OpenMenu("rpuMwst")
+            h.Type("x")
+            h.Addin.ClickControl("rbtnMwstAnderer")
+            h.Addin.ClickControl("rbtnNettoBrutto")
+            Assert.StartsWith(R.ErrorBNNBConvert.Substring(0, R.ErrorBNNBConvert.IndexOf("{")), h.Shown.Last())
         End Using
     End Sub
 
@@ -105,10 +115,10 @@ Public Class JobTests
 
     <Fact>
     Public Sub CircularReferencesAreListed()
-        Using h As New Host(Host.Book.Replace("D1 #2026-12-16#", "D1 =D1+1 -> 0"))
+        Using h As New Host(Host.Book.Replace("D1 #2026-12-16#", "D1 =D1+1 -> 0" & vbLf & "E1 =F1+1 -> 0" & vbLf & "F1 =E1*2 -> 0" & vbLf & "E2 =1+1 -> 2"))
             h.Addin.ClickControl("rbtnZirkelbezuege")
             Dim ws = h.App.Sheets(R.CircularRefs & " in Tabelle1")
-            Assert.Equal({"D1", " =D1+1", Nothing}, {ws.Range("A1").Value, ws.Range("B1").Value, ws.Range("A2").Value})
+            Assert.Equal({"D1", " =D1+1", "E1", " =F1+1", "F1", " =E1*2", Nothing}, {ws.Range("A1").Value, ws.Range("B1").Value, ws.Range("A2").Value, ws.Range("B2").Value, ws.Range("A3").Value, ws.Range("B3").Value, ws.Range("A4").Value})
         End Using
     End Sub
 
