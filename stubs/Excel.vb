@@ -262,6 +262,12 @@ Namespace Microsoft.Office.Interop.Excel
         Public Sub New(top As Integer, left As Integer, bottom As Integer, right As Integer)
             Me.Top = top : Me.Left = left : Me.Bottom = bottom : Me.Right = right
         End Sub
+
+        ''' <summary>The one cell at a key of Worksheet.CellMap.</summary>
+        Public Shared Function OfKey(key As Long) As Area
+            Dim row = CInt(key \ Worksheet.KeyFactor), col = CInt(key Mod Worksheet.KeyFactor)
+            Return New Area(row, col, row, col)
+        End Function
     End Structure
 
     Public Class Worksheet
@@ -348,7 +354,7 @@ Namespace Microsoft.Office.Interop.Excel
             Get
                 For Each key In CellMap.Keys.OrderBy(Function(k) k)
                     If CellMap(key).Formula IsNot Nothing AndAlso PrecedentKeys(key).Contains(key) Then
-                        Return New Range(Me, New List(Of Area) From {New Area(CInt(key \ KeyFactor), CInt(key Mod KeyFactor), CInt(key \ KeyFactor), CInt(key Mod KeyFactor))})
+                        Return New Range(Me, New List(Of Area) From {Area.OfKey(key)})
                     End If
                 Next
                 Return Nothing
@@ -699,7 +705,7 @@ Namespace Microsoft.Office.Interop.Excel
                     keys.UnionWith(Sheet.PrecedentKeys(k.Row * Worksheet.KeyFactor + k.Col))
                 Next
                 If keys.Count = 0 Then Throw New InvalidOperationException("No cells were found.")
-                Return New Range(Sheet, keys.Select(Function(k) New Area(CInt(k \ Worksheet.KeyFactor), CInt(k Mod Worksheet.KeyFactor), CInt(k \ Worksheet.KeyFactor), CInt(k Mod Worksheet.KeyFactor))).ToList())
+                Return New Range(Sheet, keys.Select(AddressOf Area.OfKey).ToList())
             End Get
         End Property
 
