@@ -25,8 +25,8 @@ Partial Public Class AddinModule
         ' stored language.
         Application.EnableVisualStyles()
 
-        CurrLang = GetSetting("DranoNia", "XlWFormelTools", "CurrLang", "0")
-        LangCode = GetSetting("DranoNia", "XlWFormelTools", "LangCode", "de-DE")
+        CurrLang = GetSetting(txtApp, txtSect, "CurrLang", "0")
+        LangCode = GetSetting(txtApp, txtSect, "LangCode", "de-DE")
         My.Application.ChangeUICulture(LangCode)
         My.Application.ChangeCulture(LangCode)
 
@@ -41,7 +41,7 @@ Partial Public Class AddinModule
         Dim varMwst As Object
         ' An empty stored list falls back to the defaults, and the first rate becomes the current
         ' one.
-        Dim sglMwst As String = GetSetting("DranoNia", "XlWFormelTools", "MwstSaetze", "19%|16%|7%")
+        Dim sglMwst As String = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
         If sglMwst = "" Then
             sglMwst = "19%|16%|7%"
         End If
@@ -79,9 +79,9 @@ Partial Public Class AddinModule
 
         strTmp = AppDataPath()
 
-        strTmp = GetSetting("DranoNia", "XlWFormelTools", "CurrLang", "0")
+        strTmp = GetSetting(txtApp, txtSect, "CurrLang", "0")
         CurrLang = Val(strTmp)
-        strTmp = GetSetting("DranoNia", "XlWFormelTools", "DoProto", "0")
+        strTmp = GetSetting(txtApp, txtSect, "DoProto", "0")
         DoProto = strTmp = "1"
         Call GetTitleText()
 
@@ -208,7 +208,7 @@ resized:
 
         ' LastLang was captured before the dialog opened. Cultures and ribbon resources are
         ' reapplied only when the stored language differs from it.
-        If Not GetSetting("DranoNia", "XlWFormelTools", "LangCode", "de-DE") = LastLang Then
+        If Not GetSetting(txtApp, txtSect, "LangCode", "de-DE") = LastLang Then
 
             My.Application.ChangeUICulture(LangCode)
             My.Application.ChangeCulture(LangCode)
@@ -225,7 +225,7 @@ resized:
             SwitchRibbonLanguage(adxRibbonGroupXlFT, componentResourceManager)
 
             ' CurrLang 0 selects the German caption, and any other value selects English.
-            adxRibbonGroupXlFT.Caption = IIf(CurrLang = 0, "DranoNia Excel Weekly Formel-Tools", "DranoNia Excel Weekly Formula Tools")
+            adxRibbonGroupXlFT.Caption = IIf(CurrLang = 0, txtTitel_0, txtTitel_1)
         End If
 
         If MustUpdate Then
@@ -309,7 +309,7 @@ resized:
         If Err.Number <> 0 Then
             MsgBoxError(Err.Description, "", "")
         Else
-            PlayWave("SystemAsterisk", 1)
+            PlayWave("SystemAsterisk", SND_ASYNC)
         End If
 
         DoEvents()
@@ -353,7 +353,7 @@ resized:
             rngFrom.Value = rngFrom.Value
         Next
 
-        PlayWave("SystemAsterisk", 1)
+        PlayWave("SystemAsterisk", SND_ASYNC)
 
         DoEvents()
 
@@ -427,7 +427,7 @@ Weiter:
 
         ' The success sound plays only when formulas were found and none failed.
         If lngF > 0 And lngE = 0 Then
-            PlayWave("SystemAsterisk", 1)
+            PlayWave("SystemAsterisk", SND_ASYNC)
         End If
 
         DoEvents()
@@ -464,7 +464,7 @@ Weiter:
 
         Dim wksT As Excel.Worksheet
 
-        Dim varEn As String = GetSetting("DranoNia", "XlWFormelTools", "EnglishFormulas", "0")
+        Dim varEn As String = GetSetting(txtApp, txtSect, "EnglishFormulas", "0")
         Dim English As Boolean = (varEn = "1")
 
         Dim strOut As String = "Formeln in " & rngF.Parent.Name
@@ -535,7 +535,7 @@ Weiter:
             Exit Sub
         End If
 
-        Dim sXL As String = GetSetting("DranoNia", "XlWFormelTools", "EnglishFormulas", "0"), English = sXL = "1"
+        Dim sXL As String = GetSetting(txtApp, txtSect, "EnglishFormulas", "0"), English = sXL = "1"
 
         With gobjExcel
             Dim wksC As Excel.Worksheet = CType(.ActiveSheet, Excel.Worksheet)
@@ -653,13 +653,13 @@ NextR:
 
     Private Sub rbtnXXX_PropertyChanging(ByVal sender As System.Object, ByVal e As AddinExpress.MSO.ADXRibbonPropertyChangingEventArgs) Handles rbtnBruttoNetto.PropertyChanging, rbtnInfo.PropertyChanging, rbtnOptions.PropertyChanging, rbtnHelp.PropertyChanging, rbtnFormelnKopieren.PropertyChanging, rbtnFormelErgebnisse.PropertyChanging, rbtnFormelnSchuetzen.PropertyChanging, rbtnFormelnAuflisten.PropertyChanging, rbtnZirkelbezuege.PropertyChanging, rbtnNamensRef.PropertyChanging, rbtnNettoBrutto.PropertyChanging
         On Error Resume Next
-        Dim strIO As String = GetSetting("DranoNia", "XlWFormelTools", "IconsOnly", "0")
+        Dim strIO As String = GetSetting(txtApp, txtSect, "IconsOnly", "0")
 
         Select Case e.PropertyType
-            ' For property type 8, the two VAT buttons always get True and only switch between
+            ' For ShowLabel, the two VAT buttons always get True and only switch between
             ' short and long captions by IconsOnly. Every other button gets True only when
             ' IconsOnly is "0".
-            Case CType(8, ADXRibbonControlPropertyType)
+            Case ADXRibbonControlPropertyType.ShowLabel
                 If sender Is rbtnBruttoNetto Then
                     e.Value = True
                     rbtnBruttoNetto.Caption = IIf(strIO = "1", String.Format(My.Resources.AddInResources.BruttoNettoShort), String.Format(My.Resources.AddInResources.BruttoNettoLong))
@@ -712,7 +712,7 @@ NextR:
             ix = Right(control.Id, 1)
             intMwst = CInt(ix)
 
-            sglMwst = GetSetting("DranoNia", "XlWFormelTools", "MwstSaetze", "19%|16%|7%")
+            sglMwst = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
             varMwst = Split(sglMwst, "|")
 
             CurrMwst = varMwst(intMwst)
@@ -733,7 +733,7 @@ NextR:
         ' items.
         e.Clear()
 
-        sglMwst = GetSetting("DranoNia", "XlWFormelTools", "MwstSaetze", "19%|16%|7%")
+        sglMwst = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
         varMwst = Split(sglMwst, "|")
 
         rpuT = TryCast(sender, ADXRibbonMenu)

@@ -10,8 +10,8 @@ Module GlobalResources
 
     Public Sub InitGlobalResources()
         On Error Resume Next
-        CurrLang = CInt(GetSetting("DranoNia", "XlWFormelTools", "CurrLang", "0"))
-        LangCode = GetSetting("DranoNia", "XlWFormelTools", "LangCode", "de-DE")
+        CurrLang = CInt(GetSetting(txtApp, txtSect, "CurrLang", "0"))
+        LangCode = GetSetting(txtApp, txtSect, "LangCode", "de-DE")
         LCShort = Left(LangCode, 2)
         System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo(LangCode)
         System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(LangCode)

@@ -36,7 +36,7 @@ Public Class frmInfo
         ' Version 13 yields an empty name.
         StVS = StPG & " " & Choose(intApplVers - 8, "2000", "2002", "2003", "2007", "", "2010", "2013", "2016")
         StVS = StVS & " (" & Application.ProductVersion & ")"
-        Dim StTV As String = IIf(CurrLang = 0, "Formel-Tools", "Formula Tools")
+        Dim StTV As String = IIf(CurrLang = 0, txtProgName_0, txtProgName_1)
         Dim STAT As String = StTV
 
         If LightVers Then
@@ -70,10 +70,10 @@ Public Class frmInfo
 
         ' A stored order document takes precedence over the order URL. The order button shows only
         ' if one of them is set.
-        Dim SgStOD As String = GetSetting("DranoNia", "XlWFormelTools", "BestellDOC", "")
+        Dim SgStOD As String = GetSetting(txtApp, txtSect, "BestellDOC", "")
 
         If SgStOD = "" Then
-            SgStOD = GetSetting("DranoNia", "XlWFormelTools", "BestellURL", "")
+            SgStOD = GetSetting(txtApp, txtSect, "BestellURL", "")
         End If
 
         btnShowOrder.Visible = SgStOD <> "" Or 0 <> 0

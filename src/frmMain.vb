@@ -76,7 +76,7 @@ Public Class frmMain
             .Items.Clear()
             ' The rates are stored as one "|"-separated string. A missing or empty setting falls
             ' back to the default rates.
-            Dim strMwstSaetze As String = GetSetting("DranoNia", "XlWFormelTools", "MwstSaetze", "")
+            Dim strMwstSaetze As String = GetSetting(txtApp, txtSect, "MwstSaetze", "")
             Const cdefault As String = "19%|16%|7%"
             If strMwstSaetze = "" Then strMwstSaetze = cdefault
             Dim arrMwstSaetze As Object = Split(strMwstSaetze, "|")
@@ -93,11 +93,11 @@ Public Class frmMain
         ' Switches holen
         Dim s As String
 
-        s = GetSetting("DranoNia", "XlWFormelTools", "EnglishFormulas", "0")
+        s = GetSetting(txtApp, txtSect, "EnglishFormulas", "0")
         cbEnglishFormulas.Checked = (s = "1")
 
         ' Icons over Text einstellen
-        s = GetSetting("DranoNia", "XlWFormelTools", "IconsOnly", "0")
+        s = GetSetting(txtApp, txtSect, "IconsOnly", "0")
         cbIconsOnly.Checked = (s = "1")
 
         Startup = False
@@ -194,14 +194,14 @@ Public Class frmMain
         On Error Resume Next
 
         ' The setting is stored as "1" or "0", which is the format Load compares against.
-        SaveSetting("DranoNia", "XlWFormelTools", "EnglishFormulas", IIf(cbEnglishFormulas.Checked, "1", "0"))
+        SaveSetting(txtApp, txtSect, "EnglishFormulas", IIf(cbEnglishFormulas.Checked, "1", "0"))
     End Sub
 
     Private Sub cbIconsOnly_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles cbIconsOnly.CheckedChanged
         If Startup Then Exit Sub
         On Error Resume Next
 
-        SaveSetting("DranoNia", "XlWFormelTools", "IconsOnly", IIf(cbIconsOnly.Checked, "1", "0"))
+        SaveSetting(txtApp, txtSect, "IconsOnly", IIf(cbIconsOnly.Checked, "1", "0"))
         MustUpdate = True
     End Sub
 #End Region
@@ -298,10 +298,10 @@ Public Class frmMain
             Exit Sub
         End If
 
-        SaveSetting("DranoNia", "XlWFormelTools", "MwstSaetze", s)
+        SaveSetting(txtApp, txtSect, "MwstSaetze", s)
         Changed = False
 
-        PlayWave("SystemAsterisk", 1)
+        PlayWave("SystemAsterisk", SND_ASYNC)
     End Sub
 
     Private Sub btnMwstSortXXX_Click(sender As System.Object, e As System.EventArgs) Handles btnMwstSortASC.Click, btnMwstSortDESC.Click
@@ -428,7 +428,7 @@ Public Class frmMain
 
         Changed = True
         MustUpdate = True
-        PlayWave("SystemAsterisk", 1)
+        PlayWave("SystemAsterisk", SND_ASYNC)
     End Sub
 
     Private Sub btnDelList_Click(sender As System.Object, e As System.EventArgs) Handles btnDelList.Click

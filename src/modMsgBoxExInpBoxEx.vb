@@ -96,18 +96,18 @@ Public Module modMsgBoxExInpBoxEx
             .picInfo.Top = .btnOK.Top
 
             ' Sound falls dran...
-            strDoSounds = GetSetting("DranoNia", "XlWFormelTools", "MsgSounds", "0")
+            strDoSounds = GetSetting(txtApp, txtSect, "MsgSounds", "0")
             ' Only the value "1" turns sounds on. If the install path is empty or Boing.wav is
             ' missing, a plain Beep is used instead.
             If strDoSounds = "1" Then
                 Dim _
                 strPath As String
 
-                strPath = GetSetting("DranoNia", "XlWFormelTools", "InstallPath", "")
+                strPath = GetSetting(txtApp, txtSect, "InstallPath", "")
                 If strPath <> "" Then
                     strPath = AddSlash(strPath) & "Boing.wav"
                     If Dir(strPath) <> "" Then
-                        PlayWave(strPath, 1)
+                        PlayWave(strPath, SND_ASYNC)
                     Else
                         Beep()
                     End If
@@ -283,11 +283,11 @@ Public Module modMsgBoxExInpBoxEx
             End If
 
             ' Sound falls dran...
-            strDoSounds = GetSetting("DranoNia", "XlWFormelTools", "MsgSounds", "0")
+            strDoSounds = GetSetting(txtApp, txtSect, "MsgSounds", "0")
             ' The user name "TestUser" also turns sounds on, whatever the setting. Info and
             ' Question play Boing.wav, and every other icon plays Oops.wav.
             If strDoSounds = "1" Or NetworkUserName() = "TestUser" Then
-                strSndFile = GetSetting("DranoNia", "XlWFormelTools", "InstallPath", "")
+                strSndFile = GetSetting(txtApp, txtSect, "InstallPath", "")
                 If strSndFile <> "" Then
                     If (intIcon = eIcons.vbInfo) Or (intIcon = eIcons.vbQuestion) Then
                         strSndFile = AddSlash(strSndFile) & "Boing.wav"
@@ -295,7 +295,7 @@ Public Module modMsgBoxExInpBoxEx
                         strSndFile = AddSlash(strSndFile) & "Oops.wav"
                     End If
                     If Dir(strSndFile) <> "" Then
-                        PlayWave(strSndFile, 1)
+                        PlayWave(strSndFile, SND_ASYNC)
                     Else
                         Beep()
                     End If

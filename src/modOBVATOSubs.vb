@@ -642,7 +642,7 @@ Module modOBVATOSubs
     End Function
     Public Function GetTitleText() As String
         On Error Resume Next
-        txtTitel = "DranoNia " & IIf(CurrLang = 0, "Formel-Tools", "Formula Tools")
+        txtTitel = "DranoNia " & IIf(CurrLang = 0, txtProgName_0, txtProgName_1)
         If LightVers Then
             txtTitel &= "/Light"
         Else
@@ -676,8 +676,8 @@ Module modOBVATOSubs
         txtTitel = txtTitel & " " & txtVers
 
         txtTitel = Replace(txtTitel, "&&", "&")
-        txtCmdBar = IIf(CurrLang = 0, "DranoNia Formel-Tools", "DranoNia Formula Tools")
-        txtProgName = IIf(CurrLang = 0, "Formel-Tools", "Formula Tools")
+        txtCmdBar = IIf(CurrLang = 0, txtCmdBar_0, txtCmdBar_1)
+        txtProgName = IIf(CurrLang = 0, txtProgName_0, txtProgName_1)
         txtProgName = Replace(txtProgName, "&&", "&")
         If DOCFile = "" Then
             DOCFile = IIf(CurrLang = 0, "Dokumentation", "Manual") & " DranoNia " & txtProgName & IIf(CurrLang = 0, " für ", " for ") & GetApplicationName()
@@ -985,7 +985,7 @@ Module modOBVATOSubs
         Dim strFName As String
         On Error Resume Next
         strPath = AppDataPath()
-        strFName = strPath & "ErrorLOG.txt"
+        strFName = strPath & LOGFile
         fsLOG = New FileStream(strFName, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
         sLOG = New StreamWriter(fsLOG)
         If VB.Err.Number Then MsgBox("Error opening LOG: " & VB.Err.Description, MsgBoxStyle.Critical, txtTitel)
@@ -1041,7 +1041,7 @@ Module modOBVATOSubs
         On Error Resume Next
 
         strPath = AppDataPath()
-        strFName = strPath & "ErrorLOG.txt"
+        strFName = strPath & LOGFile
 
         If Not File.Exists(strFName) Then
             If Not BeQuiet Then MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
@@ -1054,7 +1054,7 @@ Module modOBVATOSubs
         CloseLOG()
         VB.Kill(strFName)
         OpenLOG()
-        If Not BeQuiet Then PlayWave("SystemAsterisk", 1)
+        If Not BeQuiet Then PlayWave("SystemAsterisk", SND_ASYNC)
     End Sub
 
     Public Sub CopyLOG()
@@ -1067,7 +1067,7 @@ Module modOBVATOSubs
         On Error Resume Next
         CloseLOG()
         strPath = AppDataPath()
-        strFName = strPath & "ErrorLOG.txt"
+        strFName = strPath & LOGFile
         If Not File.Exists(strFName) Then
             MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
             Exit Sub
@@ -1087,7 +1087,7 @@ Module modOBVATOSubs
         Dim strFName As String
         On Error Resume Next
         strPath = AppDataPath()
-        strFName = strPath & "ErrorLOG.txt"
+        strFName = strPath & LOGFile
         If Not File.Exists(strFName) Then
             MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
             Exit Sub
@@ -1104,7 +1104,7 @@ Module modOBVATOSubs
         Dim pid As Integer
         On Error Resume Next
         strPath = AppDataPath()
-        strFName = strPath & "ErrorLOG.txt"
+        strFName = strPath & LOGFile
         If Not File.Exists(strFName) Then
             MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
             Exit Sub
@@ -1140,7 +1140,7 @@ Module modOBVATOSubs
         End If
     End Sub
 
-    Public Function PlayWave(Optional lpszName As String = "SystemAsterisk", Optional dwFlags As Integer = &H1) As Object
+    Public Function PlayWave(Optional lpszName As String = "SystemAsterisk", Optional dwFlags As Integer = SND_ASYNC) As Object
         On Error Resume Next
         PlaySound(lpszName, 0, dwFlags)
 
@@ -1181,7 +1181,7 @@ Module modOBVATOSubs
         Dim RegPath As String
         On Error Resume Next
         reghlp = "Doku"
-        strHelp = GetSetting("DranoNia", "XlWFormelTools", reghlp, "")
+        strHelp = GetSetting(txtApp, txtSect, reghlp, "")
         WriteLOG("HKCU/" & reghlp & ": " & IIf(strHelp = "", "???", strHelp))
         If strHelp = "" Then
             RegPath = "HKEY_LOCAL_MACHINE\Software\VB And VBA Program Settings\DranoNia\XlWFormelTools"
@@ -1221,8 +1221,8 @@ Module modOBVATOSubs
         Dim EP As New clsExecProg
         Dim MsgStr1 As String
         On Error Resume Next
-        Dim strOrderDOC As String = GetSetting("DranoNia", "XlWFormelTools", "BestellDOC", "")
-        Dim strOrderURL As String = GetSetting("DranoNia", "XlWFormelTools", "BestellURL", "")
+        Dim strOrderDOC As String = GetSetting(txtApp, txtSect, "BestellDOC", "")
+        Dim strOrderURL As String = GetSetting(txtApp, txtSect, "BestellURL", "")
         If strOrderDOC <> "" Then
             With EP
                 .ProgName = ""
@@ -2021,7 +2021,7 @@ Module modOBVATOSubs
             If Ret = 1 Then
                 runURL("http://www.shop.example/bestellung/formel-tools-pro")
             ElseIf Ret = 2 Then
-                ShowINetInfos("formel-tools-pro")
+                ShowINetInfos(txtProdCodePro)
             End If
         End If
         DoEvents()
@@ -2111,8 +2111,7 @@ Module modOBVATOSubs
 
     Public Sub SchedMouseClick(hWnd As IntPtr)
         hWndTimer = hWnd
-        SetTimer(hWndTimer, idTimer, VK_CAPSLOCK _
-         , SchedMouseclickTimer)
+        SetTimer(hWndTimer, idTimer, 20, SchedMouseclickTimer)
     End Sub
     Public Function GetCurrentX() As Integer
         Dim P As POINTAPI

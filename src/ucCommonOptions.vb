@@ -158,13 +158,13 @@ Public Class ucCommonOptions
             clLanguage.Items.Add("Deutsch", My.Resources.de, "de-DE")
             clLanguage.SelectedIndex = 0
             LangCode = "de-DE"
-            SaveSetting("DranoNia", "XlWFormelTools", "LangCode", LangCode)
+            SaveSetting(txtApp, txtSect, "LangCode", LangCode)
             clLanguage.Enabled = False ' weiteres Sprachpaar ist nicht vorhanden.
         Else
             clLanguage.SelectedIndex = L
         End If
 
-        Dim aSetting As String = GetSetting("DranoNia", "XlWFormelTools", "CurrLang", "0")
+        Dim aSetting As String = GetSetting(txtApp, txtSect, "CurrLang", "0")
 
         CurrLang = CInt(aSetting)
         lblLanguageTXT.Enabled = True
@@ -172,13 +172,13 @@ Public Class ucCommonOptions
         ' Without language folders (X = 0) only the fallback is listed, and the list stays disabled.
         clLanguage.Enabled = (X > 0)
         clLanguage.ForeColor = IIf(clLanguage.Enabled = True, Color.Black, Color.LightGray)
-        aSetting = GetSetting("DranoNia", "XlWFormelTools", "DoProto", "0")
+        aSetting = GetSetting(txtApp, txtSect, "DoProto", "0")
         ' A missing setting or any value other than "1" leaves logging off.
         DoProto = (aSetting = "1")
         cbDoProto.Checked = DoProto
 
-        ttForm.SetToolTip(lblLOGPath, AppDataPath() & "ErrorLOG.txt")
-        lblLOGPath.Text = "ErrorLOG.txt"
+        ttForm.SetToolTip(lblLOGPath, AppDataPath() & LOGFile)
+        lblLOGPath.Text = LOGFile
 
         Dim aMailerSwitch As String
         aMailerSwitch = AppDataPath() & "MailerLOG.txt"
@@ -213,12 +213,12 @@ Public Class ucCommonOptions
         My.Application.ChangeUICulture(LangCode)
         My.Application.ChangeCulture(LangCode)
 
-        SaveSetting("DranoNia", "XlWFormelTools", "CurrLang", CurrLang)
-        SaveSetting("DranoNia", "XlWFormelTools", "LangCode", LangCode)
+        SaveSetting(txtApp, txtSect, "CurrLang", CurrLang)
+        SaveSetting(txtApp, txtSect, "LangCode", LangCode)
 
         'control captions not yet resources
-        lblLOGPath.Text = "ErrorLOG.txt"
-        ttForm.SetToolTip(lblLOGPath, AppDataPath() & "ErrorLOG.txt")
+        lblLOGPath.Text = LOGFile
+        ttForm.SetToolTip(lblLOGPath, AppDataPath() & LOGFile)
 
 
         ' Built after the thread's UI culture is changed, so the resources come from the newly
@@ -229,8 +229,8 @@ Public Class ucCommonOptions
 
         ' Set again after applying the resources, because ApplyResources and
         ' SwitchControlsLanguage would otherwise leave the designer text and tooltip in place.
-        ttForm.SetToolTip(lblLOGPath, AppDataPath() & "ErrorLOG.txt")
-        lblLOGPath.Text = "ErrorLOG.txt"
+        ttForm.SetToolTip(lblLOGPath, AppDataPath() & LOGFile)
+        lblLOGPath.Text = LOGFile
 
         ' Raised last, so listeners see the new culture and the saved settings.
         RaiseEvent ucCO_LanguageChanged(aCode)
@@ -307,25 +307,25 @@ Public Class ucCommonOptions
 
     Private Sub btnLOGExplorer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLOGExplorer.Click
         On Error Resume Next
-        SendMessage(btnLOGExplorer.Handle, 8, 0, 0)
+        SendMessage(btnLOGExplorer.Handle, WM_KILLFOCUS, 0, 0)
         ExplorerLOG()
     End Sub
 
     Private Sub btnLOGNotepad_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLOGNotepad.Click
         On Error Resume Next
-        SendMessage(btnLOGNotepad.Handle, 8, 0, 0)
+        SendMessage(btnLOGNotepad.Handle, WM_KILLFOCUS, 0, 0)
         NotepadLOG()
     End Sub
 
     Private Sub btnLOGClipboard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLOGClipboard.Click
         On Error Resume Next
-        SendMessage(btnLOGClipboard.Handle, 8, 0, 0)
+        SendMessage(btnLOGClipboard.Handle, WM_KILLFOCUS, 0, 0)
         CopyLOG()
     End Sub
 
     Private Sub btnLOGDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLOGDelete.Click
         On Error Resume Next
-        SendMessage(btnLOGDelete.Handle, 8, 0, 0)
+        SendMessage(btnLOGDelete.Handle, WM_KILLFOCUS, 0, 0)
         DeleteLOG(False)
     End Sub
 
@@ -334,7 +334,7 @@ Public Class ucCommonOptions
 
         If Startup Then Exit Sub
         ' Stored as "1" or "0". Load treats only "1" as on.
-        SaveSetting("DranoNia", "XlWFormelTools", "DoProto", IIf(cbDoProto.Checked, "1", "0"))
+        SaveSetting(txtApp, txtSect, "DoProto", IIf(cbDoProto.Checked, "1", "0"))
         DoProto = cbDoProto.Checked
     End Sub
 
