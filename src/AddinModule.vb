@@ -225,7 +225,7 @@ resized:
             SwitchRibbonLanguage(adxRibbonGroupXlFT, componentResourceManager)
 
             ' CurrLang 0 selects the German caption, and any other value selects English.
-            adxRibbonGroupXlFT.Caption = IIf(CurrLang = 0, txtTitel_0, txtTitel_1)
+            adxRibbonGroupXlFT.Caption = IIf(CurrLang = eLangID.de, txtTitel_0, txtTitel_1)
         End If
 
         If MustUpdate Then

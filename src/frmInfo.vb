@@ -36,7 +36,7 @@ Public Class frmInfo
         ' Version 13 yields an empty name.
         StVS = StPG & " " & Choose(intApplVers - 8, "2000", "2002", "2003", "2007", "", "2010", "2013", "2016")
         StVS = StVS & " (" & Application.ProductVersion & ")"
-        Dim StTV As String = IIf(CurrLang = 0, txtProgName_0, txtProgName_1)
+        Dim StTV As String = IIf(CurrLang = eLangID.de, txtProgName_0, txtProgName_1)
         Dim STAT As String = StTV
 
         If LightVers Then
@@ -44,16 +44,16 @@ Public Class frmInfo
         ElseIf DemoVers Then
             StTV = StTV & "/Testversion"
         ElseIf GratisVers Then
-            StTV = StTV & IIf(CurrLang = 0, "/Gratis", "/Free")
+            StTV = StTV & IIf(CurrLang = eLangID.de, "/Gratis", "/Free")
         ElseIf EnterpriseVers Then
             StTV = StTV & "/Enterprise"
-        ElseIf 0 <> 0 And InStr(StTV, "/Pro") = 0 Then
+        ElseIf HasProVers And InStr(StTV, "/Pro") = 0 Then
             StTV = StTV & "/Pro"
         End If
         If NetVers Then
             StTV = StTV & " (N)"
         ElseIf SingleUserVers Then
-            StTV = StTV & IIf(CurrLang = 0, " (E)", " (S)")
+            StTV = StTV & IIf(CurrLang = eLangID.de, " (E)", " (S)")
         End If
 
         With Me
@@ -63,7 +63,7 @@ Public Class frmInfo
             llServiceMail.Image = ilIcons.Images("MailEdit")
         End With
 
-        btnShowOrder.Text = IIf(CurrLang = 0, "Vollversion bestellen", "Order full version")
+        btnShowOrder.Text = IIf(CurrLang = eLangID.de, "Vollversion bestellen", "Order full version")
         btnHelp.Visible = HasHelp
         lblProg.Visible = HasHelp
         lblCR.Top = IIf(HasHelp, lblCR.Top, lblProg.Top)
@@ -79,11 +79,11 @@ Public Class frmInfo
         btnShowOrder.Visible = SgStOD <> "" Or 0 <> 0
 
         lblProdukt.Text = "DranoNia " & txtProgName & vbCrLf &
-            IIf(CurrLang = 0, "für ", "for ") & StPG & " " & txtVers
+            IIf(CurrLang = eLangID.de, "für ", "for ") & StPG & " " & txtVers
         lblCR.Text = Year(Now()) & " © DranoNia Publishing, Erika Muster"
-        lblTools.Text = IIf(CurrLang = 0, "Weitere ", "More ") & StPG & IIf(CurrLang = 0, "-Tools:", " tools:")
-        urlToolsKatalog.Text = StPG & IIf(CurrLang = 0, "-Katalog", " catalog")
-        ttForm.SetToolTip(urlToolsKatalog, IIf(CurrLang = 0, " Klicken Sie hier, um unseren " & StPG & "-Katalog anzuzeigen", " Click here to visit our catalog with " & StPG & " tools"))
+        lblTools.Text = IIf(CurrLang = eLangID.de, "Weitere ", "More ") & StPG & IIf(CurrLang = eLangID.de, "-Tools:", " tools:")
+        urlToolsKatalog.Text = StPG & IIf(CurrLang = eLangID.de, "-Katalog", " catalog")
+        ttForm.SetToolTip(urlToolsKatalog, IIf(CurrLang = eLangID.de, " Klicken Sie hier, um unseren " & StPG & "-Katalog anzuzeigen", " Click here to visit our catalog with " & StPG & " tools"))
 
     End Sub
 

@@ -7,7 +7,7 @@ Public Class frmInpBoxEx
         On Error Resume Next
         ' Die Höhe folgt der Buttonzeile, die InpBoxEx gesetzt hat.
         Me.ClientSize = New Size(Me.ClientSize.Width, btnOK.Top + btnOK.Height + 12)
-        btnCancel.Text = IIf(CurrLang = 0, "Abbrechen", "Cancel")
+        btnCancel.Text = IIf(CurrLang = eLangID.de, "Abbrechen", "Cancel")
         txtInput.SelectAll()
     End Sub
 

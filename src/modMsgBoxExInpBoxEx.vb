@@ -341,8 +341,8 @@ Public Module modMsgBoxExInpBoxEx
         ' pressed without the checkbox. CurrLang 0 gives the German captions, and any other value
         ' gives English.
         MsgBoxJN = MsgBoxEx(strQuestion, _
-                                 New Object() {IIf(CurrLang = 0, "Ja", "Yes"), _
-                                                IIf(CurrLang = 0, "Nein", "No")}, _
+                                 New Object() {IIf(CurrLang = eLangID.de, "Ja", "Yes"), _
+                                                IIf(CurrLang = eLangID.de, "Nein", "No")}, _
                                                 ICO, 2, 2, False, txtTitel, strInfos) = 1
 
     End Function

@@ -642,7 +642,7 @@ Module modOBVATOSubs
     End Function
     Public Function GetTitleText() As String
         On Error Resume Next
-        txtTitel = "DranoNia " & IIf(CurrLang = 0, txtProgName_0, txtProgName_1)
+        txtTitel = "DranoNia " & IIf(CurrLang = eLangID.de, txtProgName_0, txtProgName_1)
         If LightVers Then
             txtTitel &= "/Light"
         Else
@@ -651,15 +651,15 @@ Module modOBVATOSubs
             Else
                 If GratisVers Then
                     If LICInfos.strLICType <> "" Then
-                        txtTitel &= IIf(CurrLang = 0, "/Sonderaktion", "/Promotions")
+                        txtTitel &= IIf(CurrLang = eLangID.de, "/Sonderaktion", "/Promotions")
                     Else
-                        txtTitel &= IIf(CurrLang = 0, "/Gratis", "/Free")
+                        txtTitel &= IIf(CurrLang = eLangID.de, "/Gratis", "/Free")
                     End If
                 Else
                     If EnterpriseVers Then
                         txtTitel &= "/Enterprise"
                     Else
-                        If False And InStr(txtTitel, "/Pro") = 0 Then
+                        If HasProVers And InStr(txtTitel, "/Pro") = 0 Then
                             txtTitel &= "/Pro"
                         End If
                     End If
@@ -670,17 +670,17 @@ Module modOBVATOSubs
             txtTitel &= " (N)"
         Else
             If SingleUserVers Then
-                txtTitel &= IIf(CurrLang = 0, " (E)", " (S)")
+                txtTitel &= IIf(CurrLang = eLangID.de, " (E)", " (S)")
             End If
         End If
         txtTitel = txtTitel & " " & txtVers
 
         txtTitel = Replace(txtTitel, "&&", "&")
-        txtCmdBar = IIf(CurrLang = 0, txtCmdBar_0, txtCmdBar_1)
-        txtProgName = IIf(CurrLang = 0, txtProgName_0, txtProgName_1)
+        txtCmdBar = IIf(CurrLang = eLangID.de, txtCmdBar_0, txtCmdBar_1)
+        txtProgName = IIf(CurrLang = eLangID.de, txtProgName_0, txtProgName_1)
         txtProgName = Replace(txtProgName, "&&", "&")
         If DOCFile = "" Then
-            DOCFile = IIf(CurrLang = 0, "Dokumentation", "Manual") & " DranoNia " & txtProgName & IIf(CurrLang = 0, " für ", " for ") & GetApplicationName()
+            DOCFile = IIf(CurrLang = eLangID.de, "Dokumentation", "Manual") & " DranoNia " & txtProgName & IIf(CurrLang = eLangID.de, " für ", " for ") & GetApplicationName()
         End If
     End Function
 
@@ -1044,11 +1044,11 @@ Module modOBVATOSubs
         strFName = strPath & LOGFile
 
         If Not File.Exists(strFName) Then
-            If Not BeQuiet Then MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
+            If Not BeQuiet Then MsgBoxError(IIf(CurrLang = eLangID.de, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
             Exit Sub
         End If
         If Not BeQuiet Then
-            Str1 = IIf(CurrLang = 0, "LOG-Datei wirklich löschen?", "Really delete LOG file?") & vbCrLf & vbCrLf & strFName
+            Str1 = IIf(CurrLang = eLangID.de, "LOG-Datei wirklich löschen?", "Really delete LOG file?") & vbCrLf & vbCrLf & strFName
             If MsgBoxJN(Str1, eIcons.vbQuestion, "") = False Then Exit Sub
         End If
         CloseLOG()
@@ -1069,7 +1069,7 @@ Module modOBVATOSubs
         strPath = AppDataPath()
         strFName = strPath & LOGFile
         If Not File.Exists(strFName) Then
-            MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
+            MsgBoxError(IIf(CurrLang = eLangID.de, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
             Exit Sub
         End If
         fs = New FileStream(strFName, FileMode.Open, FileAccess.Read)
@@ -1078,7 +1078,7 @@ Module modOBVATOSubs
         sr.Close()
         OpenLOG()
         My.Computer.Clipboard.SetText(strSaveLOG)
-        MsgBoxInfo(IIf(CurrLang = 0, "Inhalt aus LOG-Datei wurde in Zwischenablage kopiert...", "Contents of LOG file copied to clipboard..."), "", 0, Nothing, "")
+        MsgBoxInfo(IIf(CurrLang = eLangID.de, "Inhalt aus LOG-Datei wurde in Zwischenablage kopiert...", "Contents of LOG file copied to clipboard..."), "", 0, Nothing, "")
     End Sub
 
     Public Sub NotepadLOG()
@@ -1089,7 +1089,7 @@ Module modOBVATOSubs
         strPath = AppDataPath()
         strFName = strPath & LOGFile
         If Not File.Exists(strFName) Then
-            MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
+            MsgBoxError(IIf(CurrLang = eLangID.de, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
             Exit Sub
         End If
         If Not sLOG Is Nothing Then Call sLOG.Flush()
@@ -1106,7 +1106,7 @@ Module modOBVATOSubs
         strPath = AppDataPath()
         strFName = strPath & LOGFile
         If Not File.Exists(strFName) Then
-            MsgBoxError(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
+            MsgBoxError(IIf(CurrLang = eLangID.de, "LOG-Datei nicht gefunden...", "LOG file not found..."), "", "")
             Exit Sub
         End If
         If Not sLOG Is Nothing Then Call sLOG.Flush()
@@ -1155,7 +1155,7 @@ Module modOBVATOSubs
             flags += Microsoft.VisualBasic.MsgBoxStyle.SystemModal
         End If
         Beep()
-        MsgBox(IIf(CurrLang = 0, "Funktion " & strMsg & " noch nicht freigegeben...", "Function " & strMsg & " not available yet..."), flags, txtTitel)
+        MsgBox(IIf(CurrLang = eLangID.de, "Funktion " & strMsg & " noch nicht freigegeben...", "Function " & strMsg & " not available yet..."), flags, txtTitel)
     End Sub
 
     Public Sub MomentanNicht(Optional strMsg As String = "")
@@ -1163,7 +1163,7 @@ Module modOBVATOSubs
         On Error Resume Next
         If strMsg <> "" Then strMsg = "'" & strMsg & "'"
         VB.Beep()
-        VB.MsgBox(IIf(CurrLang = 0, "Funktion " & strMsg & " momentan nicht freigegeben...", "Function " & strMsg & " currently not available..."), MsgBoxStyle.Information, txtTitel)
+        VB.MsgBox(IIf(CurrLang = eLangID.de, "Funktion " & strMsg & " momentan nicht freigegeben...", "Function " & strMsg & " currently not available..."), MsgBoxStyle.Information, txtTitel)
     End Sub
 
     Public Sub ShowInfo()
@@ -1203,7 +1203,7 @@ Module modOBVATOSubs
             WriteLOG("Dir$(strPath & DOCFile & '.*'): " & Dir(strPath & DOCFile & ".*"))
             strHelp = Dir(strPath & DOCFile & ".*")
             If strHelp = "" Or Dir(strPath & strHelp) = "" Then
-                MsgStr1 = IIf(CurrLang = 0, "Sie finden eine Kurzanleitung zu diesem Add-In im Startmenü unter 'Programme-DranoNia'...", "You'll find a first steps documentation in 'Start-Programs-DranoNia'...")
+                MsgStr1 = IIf(CurrLang = eLangID.de, "Sie finden eine Kurzanleitung zu diesem Add-In im Startmenü unter 'Programme-DranoNia'...", "You'll find a first steps documentation in 'Start-Programs-DranoNia'...")
                 MsgBoxInfo(MsgStr1, "", 0, Nothing, "")
                 Exit Sub
             Else
@@ -1231,7 +1231,7 @@ Module modOBVATOSubs
                 .ExecProg(False)
                 If .EPError Then
                     Beep()
-                    MsgStr1 = IIf(CurrLang = 0, _
+                    MsgStr1 = IIf(CurrLang = eLangID.de, _
                                   "Das Bestellformular (" & ExtOnly(strOrderDOC) & ") kann auf diesem System nicht angezeigt werden, weil die dazugehörende Anwendung nicht installiert ist - nutzen Sie statt dessen einfach die Online-Bestellung im Internet...", _
                                   "The order form (" & ExtOnly(strOrderDOC) & ") can't be displayed on this system, because the corresponding application can't be found - we'll use the internet online shop instead...")
                     ResAns = MsgBox(MsgStr1, MsgBoxStyle.OkCancel Or MsgBoxStyle.Information, txtTitel)
@@ -1243,7 +1243,7 @@ Module modOBVATOSubs
             If strOrderURL <> "" Then
                 runURL(strOrderURL)
             Else
-                MsgStr1 = IIf(CurrLang = 0, "Sie finden eine Bestellmöglichkeit zu diesem Add-In im Start-Menü unter 'Programme-DranoNia'...", "You'll find an order form in 'Start-Programs-DranoNia'...")
+                MsgStr1 = IIf(CurrLang = eLangID.de, "Sie finden eine Bestellmöglichkeit zu diesem Add-In im Start-Menü unter 'Programme-DranoNia'...", "You'll find an order form in 'Start-Programs-DranoNia'...")
                 VB.Beep()
                 VB.MsgBox(MsgStr1, MsgBoxStyle.Information, txtTitel)
             End If
@@ -1530,7 +1530,7 @@ Module modOBVATOSubs
 
             If strFilter = "" And strExt <> "" Then strFilter = strExt & "-Dateien (*." & strExt & ")|*." & strExt
             If strFilter <> "" And Not strFilter.EndsWith("|") Then strFilter = strFilter & "|"
-            strFilter = strFilter & IIf(CurrLang = 0, "Alle Dateien", "All files") & " (*.*)|*.*"
+            strFilter = strFilter & IIf(CurrLang = eLangID.de, "Alle Dateien", "All files") & " (*.*)|*.*"
             .Filter = strFilter
             .FilterIndex = 0
             .Multiselect = False
@@ -1982,15 +1982,15 @@ Module modOBVATOSubs
         On Error Resume Next
         If strAddMsg <> "" Then strMessage = (strAddMsg & vbCrLf & vbCrLf)
         If ByMail Then
-            strButtons = IIf(CurrLang = 0, New Object() {"Infos anfordern", "OK"}, New Object() {"Get infos", "OK"})
+            strButtons = IIf(CurrLang = eLangID.de, New Object() {"Infos anfordern", "OK"}, New Object() {"Get infos", "OK"})
             nButtons = 2
-            strMessage &= IIf(CurrLang = 0, _
+            strMessage &= IIf(CurrLang = eLangID.de, _
                       "Einige Zusatzfunktionen stehen Ihnen in vollem Umfang erst in der Pro-Version des Add-Ins zur Verfügung. Klicken Sie auf 'Infos anfordern', um weitere Infomationen zur Pro-Version anzufordern...", _
                       "Some additonal functions are only available in the Pro version of this add in. Click on 'Get infos' to get more infos about the Pro version by mail... ")
         Else
-            strButtons = IIf(CurrLang = 0, New Object() {"Bestellung", "Infos", "OK"}, New Object() {"Order", "Infos", "OK"})
+            strButtons = IIf(CurrLang = eLangID.de, New Object() {"Bestellung", "Infos", "OK"}, New Object() {"Order", "Infos", "OK"})
             nButtons = 3
-            strMessage &= IIf(CurrLang = 0, _
+            strMessage &= IIf(CurrLang = eLangID.de, _
                 "Einige Zusatzfunktionen stehen Ihnen in vollem Umfang erst in der Pro-Version des Add-Ins zur Verfügung. Klicken Sie auf 'Bestellung', um die Pro-Version zu bestellen oder auf 'Infos', um weitere Informationen zur Pro-Version im Internet abzurufen...", _
                 "Some additonal functions are only available in the Pro version of this add in. Click on 'Order' to order the Pro version or on 'Infos' to get more infos about the Pro version... ")
 

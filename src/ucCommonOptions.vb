@@ -205,8 +205,8 @@ Public Class ucCommonOptions
 
         ' bringt Language-Code auf die Schiene
         LangCode = aCode
-        ' 0 for any code starting with "de", 1 for every other language.
-        CurrLang = CInt(IIf(aCode.StartsWith("de"), 0, 1))
+        ' German for any code starting with "de", English for every other language.
+        CurrLang = IIf(aCode.StartsWith("de"), eLangID.de, eLangID.en)
 
         ' ändert die Sprache
         System.Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo(LangCode)
@@ -275,7 +275,7 @@ Public Class ucCommonOptions
         aAddIn = gobjApplication.COMAddIns
         If Err.Number <> 0 Then
             Beep()
-            MsgBox(GetApplicationName() & IIf(CurrLang = 0, " nicht gefunden...", " not running..."), MsgBoxStyle.Exclamation, txtTitel)
+            MsgBox(GetApplicationName() & IIf(CurrLang = eLangID.de, " nicht gefunden...", " not running..."), MsgBoxStyle.Exclamation, txtTitel)
             Exit Sub
         End If
 
@@ -298,7 +298,7 @@ Public Class ucCommonOptions
 
         Beep()
         MsgBox(aList & vbNewLine _
-              & IIf(CurrLang = 0, _
+              & IIf(CurrLang = eLangID.de, _
                     "Aufstellung wurde in die Zwischenablage kopiert und kann nun in eine Nachricht an den Kundenservice eingefügt werden..." _
                     , "List was copied to clipboard and may now be inserted into a mail to customer service..." _
                     ), MsgBoxStyle.Information, txtTitel)
