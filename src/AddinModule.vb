@@ -41,12 +41,12 @@ Partial Public Class AddinModule
         Dim varMwst As Object
         ' An empty stored list falls back to the defaults, and the first rate becomes the current
         ' one.
-        Dim sglMwst As String = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
-        If sglMwst = "" Then
-            sglMwst = "19%|16%|7%"
+        Dim strMwst As String = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
+        If strMwst = "" Then
+            strMwst = "19%|16%|7%"
         End If
 
-        varMwst = Split(sglMwst, "|")
+        varMwst = Split(strMwst, "|")
         CurrMwst = varMwst(0)
         intMwstMax = UBound(varMwst)
 
@@ -571,7 +571,7 @@ Weiter:
             ' output rows are offset from that address.
             Dim strAct As String = .ActiveCell.Address
             wksC.Activate()
-            Dim sngRow As Long = 0
+            Dim lngRow As Long = 0
 
             For Each rngU In wksC.UsedRange
                 If Left(rngU.Formula, 1) <> "=" Then GoTo NextR
@@ -581,16 +581,16 @@ Weiter:
                 ' Precedents call fail, and Resume Next then goes on to the GoTo.
                 If .Intersect(rngU, rngU.Precedents) Is Nothing Then GoTo NextR
 
-                wksN.Range(strAct).Offset(sngRow, 0).Value = rngU.Address(False, False)
+                wksN.Range(strAct).Offset(lngRow, 0).Value = rngU.Address(False, False)
                 If English Then
                     ' The EnglishFormulas setting chooses Formula over FormulaLocal. The leading
                     ' space keeps the formula as text.
-                    wksN.Range(strAct).Offset(sngRow, 1).Value = " " & rngU.Formula
+                    wksN.Range(strAct).Offset(lngRow, 1).Value = " " & rngU.Formula
                 Else
-                    wksN.Range(strAct).Offset(sngRow, 1).Value = " " & rngU.FormulaLocal
+                    wksN.Range(strAct).Offset(lngRow, 1).Value = " " & rngU.FormulaLocal
                 End If
 
-                sngRow = sngRow + 1
+                lngRow = lngRow + 1
 NextR:
             Next
 
@@ -678,42 +678,39 @@ NextR:
 
         Dim varMwst As Object
         Dim intMwst As Integer
-        Dim sglMwst As String
+        Dim strMwst As String
 
         If control.Id = "rbtnMwstAnderer" Then
-            sglMwst = InpBoxEx(String.Format(My.Resources.AddInResources.OtherVATRate), txtTitel, "", eIcons.vbQuestion, "OK", "", False, "", False)
-            If sglMwst = "" Then
+            strMwst = InpBoxEx(String.Format(My.Resources.AddInResources.OtherVATRate), txtTitel, "", eIcons.vbQuestion, "OK", "", False, "", False)
+            If strMwst = "" Then
                 Exit Sub
             Else
                 ' Spaces are removed, then the first dot or comma becomes the Excel decimal
                 ' separator if that separator is not already present, e.g. "5.5" with "," gives
                 ' "5,5". A missing percent sign is appended, so "7" becomes "7%".
-                sglMwst = Trim(Replace(sglMwst, " ", ""))
-                If InStr(sglMwst, ".") <> 0 Or InStr(sglMwst, ",") <> 0 Then
-                    If InStr(sglMwst, gstrDecChar) = 0 Then
+                strMwst = Trim(Replace(strMwst, " ", ""))
+                If InStr(strMwst, ".") <> 0 Or InStr(strMwst, ",") <> 0 Then
+                    If InStr(strMwst, gstrDecChar) = 0 Then
                         If gstrDecChar = "," Then
-                            Mid(sglMwst, InStr(sglMwst, "."), 1) = gstrDecChar
+                            Mid(strMwst, InStr(strMwst, "."), 1) = gstrDecChar
                         ElseIf gstrDecChar = "." Then
-                            Mid(sglMwst, InStr(sglMwst, ","), 1) = gstrDecChar
+                            Mid(strMwst, InStr(strMwst, ","), 1) = gstrDecChar
                         End If
                     End If
                 End If
-                If InStr(sglMwst, "%") = 0 Then
-                    sglMwst = sglMwst & "%"
+                If InStr(strMwst, "%") = 0 Then
+                    strMwst = strMwst & "%"
                 End If
-                CurrMwst = sglMwst
-                rpuMwst.Caption = sglMwst
+                CurrMwst = strMwst
+                rpuMwst.Caption = strMwst
             End If
         Else
-            Dim ix As String
-
             ' The index is the last character of the id built in rpuMwst_OnCreate, e.g.
             ' "rbtnMwst_2" gives 2. This mapping holds for indexes 0 to 9.
-            ix = Right(control.Id, 1)
-            intMwst = CInt(ix)
+            intMwst = CInt(Right(control.Id, 1))
 
-            sglMwst = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
-            varMwst = Split(sglMwst, "|")
+            strMwst = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
+            varMwst = Split(strMwst, "|")
 
             CurrMwst = varMwst(intMwst)
             rpuMwst.Caption = CurrMwst
@@ -722,7 +719,7 @@ NextR:
     End Sub
 
     Private Sub rpuMwst_OnCreate(ByVal sender As Object, ByVal e As AddinExpress.MSO.ADXRibbonCreateMenuEventArgs) Handles rpuMwst.OnCreate
-        Dim intMwst As Integer, sglMwst As String = ""
+        Dim intMwst As Integer, strMwst As String = ""
         Dim rbtnT As ADXRibbonButton, rpuT As ADXRibbonMenu
         Dim varMwst As Object
         Dim sepMwst As ADXRibbonMenuSeparator
@@ -733,8 +730,8 @@ NextR:
         ' items.
         e.Clear()
 
-        sglMwst = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
-        varMwst = Split(sglMwst, "|")
+        strMwst = GetSetting(txtApp, txtSect, "MwstSaetze", "19%|16%|7%")
+        varMwst = Split(strMwst, "|")
 
         rpuT = TryCast(sender, ADXRibbonMenu)
         ' Each rebuild shows the current rate as the menu caption.

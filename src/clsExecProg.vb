@@ -75,13 +75,11 @@ Public Class clsExecProg
     ''' </summary>
     Public ReadOnly Property IsRunning() As Boolean
         Get
-            Dim TempResult As Boolean = False
             If prc Is Nothing Then
-                TempResult = False
+                Return False
             Else
-                TempResult = Not (prc.HasExited)
+                Return Not (prc.HasExited)
             End If
-            Return (TempResult)
         End Get
     End Property
 

@@ -555,7 +555,7 @@ Public Class frmMain
                     Err.Clear()
                     .rngRefersTo = objName.RefersToRange
                     If Err.Number Then
-                        .rngRefersTo = .rngRefersTo
+                        .rngRefersTo = Nothing
                     End If
 
                 End With

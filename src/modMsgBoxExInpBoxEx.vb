@@ -254,7 +254,7 @@ Public Module modMsgBoxExInpBoxEx
             ' 8-pixel gaps. For example, on a form 500 wide, two 90-pixel buttons land at Left 304
             ' and 402.
             For i = UBound(arrButtons) To LBound(arrButtons) Step -1
-                oBtn = CType(.Controls("btn" & CType(i + 1, String)), Button)
+                oBtn = CType(.Controls("btn" & (i + 1)), Button)
                 With oBtn
                     .Visible = True
                     .Text = " " & arrButtons(i).ToString & " "
@@ -272,13 +272,13 @@ Public Module modMsgBoxExInpBoxEx
             .picInfo.Top = .Controls("btn1").Top
 
             If DefBtn <> 0 Then
-                oBtn = CType(.Controls("btn" & CType(DefBtn, String)), Button)
+                oBtn = CType(.Controls("btn" & DefBtn), Button)
                 .AcceptButton = oBtn
                 oBtn.Select()
                 oBtn.Focus()
             End If
             If EscBtn <> 0 Then
-                oBtn = CType(.Controls("btn" & CType(EscBtn, String)), Button)
+                oBtn = CType(.Controls("btn" & EscBtn), Button)
                 .CancelButton = oBtn
             End If
 
@@ -429,12 +429,12 @@ Public Module modMsgBoxExInpBoxEx
         On Error Resume Next
 
         bRC = MsgBoxEx("Dies ist nur ein Test, der im Final Release wieder rausfliegt!", arrBtns, eIcons.vbExclamation, 1, 4, False, txtTitel)
-        bRC = MsgBoxEx("Es wurde auf Button " & CType(bRC, String) & " geklickt...", _
+        bRC = MsgBoxEx("Es wurde auf Button " & bRC & " geklickt...", _
                         New Object() {"OK", "Abbrechen"}, eIcons.vbInfo, 1, 2, True, txtTitel)
         ' A result above 256 means the checkbox was checked. Subtracting 256 gives the button
         ' number.
         If bRC > 256 Then
-            MsgBox("Checkbox aktiviert, btn= " & CType(bRC - 256, String))
+            MsgBox("Checkbox aktiviert, btn= " & (bRC - 256))
         End If
 
 

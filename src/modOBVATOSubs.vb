@@ -2000,16 +2000,16 @@ Module modOBVATOSubs
         DoEvents()
         If ByMail Then
             If Ret = 1 Then
-                Dim strExpMail As Object
+                Dim objExpMail As Object
                 If GetApplicationName() = "Outlook" Then
-                    strExpMail = gobjApplication.GetNamespace("MAPI").GetDefaultFolder(4).Items.Add()
-                    With strExpMail
+                    objExpMail = gobjApplication.GetNamespace("MAPI").GetDefaultFolder(4).Items.Add()
+                    With objExpMail
                         .To = "kundenservice@shop.example"
                         .Subject = "Pro-Version DranoNia " & Replace(txtProgName, "&", "+") & " für " & GetApplicationName() & "..."
                         .Body = vbCrLf & "Bitte senden Sie mir weitere Informationen!"
                         .Save()
                     End With
-                    strExpMail = Nothing
+                    objExpMail = Nothing
                     VB.Beep()
                     VB.MsgBox("Outlook kann keine Nachrichten zur Bearbeitung anzeigen, wenn ein Dialog geöffnet ist - Anforderung wurde im Postausgang bzw. in den Entwürfen abgelegt. Bitte wie gewünscht komplettieren und senden...", MsgBoxStyle.Information, txtTitel)
 

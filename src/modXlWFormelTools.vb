@@ -141,7 +141,6 @@ ErrConvert:
         Dim i As Integer
         Dim j As Integer
         Dim Mid As Object
-        Dim fSuccess As Boolean
 
         ' A range of zero or one element ends the recursion.
         If High <= Low Then Return True
@@ -161,8 +160,8 @@ ErrConvert:
                 If arrNames(j).strSort > Mid Then j = j - 1
             End If
         Loop
-        fSuccess = QuickSortNames(arrNames, Low, j)
-        fSuccess = QuickSortNames(arrNames, i, High)
+        QuickSortNames(arrNames, Low, j)
+        QuickSortNames(arrNames, i, High)
         Return True
     End Function
 #Region "Properties and Events"

@@ -241,13 +241,9 @@ Public Class ucCommonOptions
     ' ============================================================================================
 
     Private Sub clLanguage_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles clLanguage.SelectedIndexChanged
-        Dim bCode As Boolean
-
-        bCode = False
-
         ' Loading fills clLanguage and sets SelectedIndex, which raises this event. Without the
         ' Startup check, every load would switch the language and rewrite the saved settings.
-        If Startup Or bCode Then Exit Sub
+        If Startup Then Exit Sub
         SwitchLanguage()
     End Sub
 
@@ -342,9 +338,6 @@ Public Class ucCommonOptions
     End Sub
 
     Private Sub grpProto_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles grpProto.LocationChanged
-        Dim myGroupbox As GroupBox
-        myGroupbox = grpProto
-        myGroupbox = Nothing
     End Sub
 
 End Class
