@@ -30,7 +30,7 @@ Public Module modMsgBoxExInpBoxEx
                               Optional ByVal CheckboxState As Boolean = False) As String
         'Show an Input Dialog
         '====================
-        ' strPrompt         -> Abzufragender Echte
+        ' strPrompt         -> Abzufragender Text
         ' strTitle          -> Titelzeile der Inputbox
         ' strDefault        -> Defaultantwort
         ' intIcon           -> Icon, das angezeigt werden soll (s. enum oben)
@@ -100,8 +100,7 @@ Public Module modMsgBoxExInpBoxEx
             ' Only the value "1" turns sounds on. If the install path is empty or Boing.wav is
             ' missing, a plain Beep is used instead.
             If strDoSounds = "1" Then
-                Dim _
-                strPath As String
+                Dim strPath As String
 
                 strPath = GetSetting(txtApp, txtSect, "InstallPath", "")
                 If strPath <> "" Then
@@ -148,7 +147,7 @@ Public Module modMsgBoxExInpBoxEx
                              Optional ByVal ParentHandle As Object = Nothing) As Integer
         'Show a MessageBoxEx
         '===================
-        ' strPrompt               -> Abzufragender Echte
+        ' strPrompt               -> Abzufragender Text
         ' arrButtons              -> Array mit Buttonnamen (systemunabhängig!)
         ' intIcon                 -> Icon, das angezeigt werden soll (s. enum oben)
         ' DefBtn                  -> Default-Button (0..n)
@@ -187,8 +186,7 @@ Public Module modMsgBoxExInpBoxEx
         ' wird spätestens hier wieder zum Realisten...
 
         If arrButtons Is Nothing Then
-            Dim _
-            arrDef(0) As Object
+            Dim arrDef(0) As Object
 
             arrDef(0) = "OK"
             arrButtons = arrDef
@@ -422,8 +420,7 @@ Public Module modMsgBoxExInpBoxEx
 
     Public Sub TestMBE()
         Dim bRC, i As Integer
-        Dim _
-        arrBtns() As Object = New Object() {"Schaltfläche 1", "Schaltfläche 2", _
+        Dim arrBtns() As Object = New Object() {"Schaltfläche 1", "Schaltfläche 2", _
                                             "Schaltfläche 3", "Abbrechen"}
 
         On Error Resume Next

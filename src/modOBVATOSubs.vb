@@ -193,8 +193,6 @@ Module modOBVATOSubs
         ByVal lParam As Integer) _
         As Integer
 
-    ' 2. GetDesktopWindow
-
     Public Declare Function GetDesktopWindow Lib "user32" _
         Alias "GetDesktopWindow" () _
         As IntPtr
@@ -632,7 +630,7 @@ Module modOBVATOSubs
     End Function
 
     Public Function AddSlash(aPath As String) As String
-        ' Adds SlashD if not there    
+        ' Adds a backslash if not there    
         On Error Resume Next
         If (aPath & "") = "" Then Return ""
         AddSlash = aPath
@@ -685,7 +683,7 @@ Module modOBVATOSubs
     End Function
 
     Public Function SubSlash(strPath As String) As String
-        ' removes SlashD if there   
+        ' removes the backslash at the end if there   
         On Error Resume Next
         If (strPath & "") = "" Then Return ""
         If strPath.EndsWith("\") Then
@@ -711,7 +709,7 @@ Module modOBVATOSubs
     End Function
 
     Public Function ParentDir(aPath As String) As String
-        ' Gives next ParentD, e.g. MyParentD C:\USR returns: C:
+        ' Gives the parent dir, e.g. ParentDir C:\USR returns: C:
         On Error Resume Next
         If VB.Right(aPath, 1) = "\" Then aPath = SubSlash(aPath)
         Dim i As Integer = VB.Len(aPath)
@@ -723,10 +721,10 @@ Module modOBVATOSubs
     End Function
 
     Public Function LastPathName(strPath As String, Optional FromFolder As String = "") As String
-        ' Gives Last D from a fully qualified Path
+        ' Gives the last dir from a fully qualified Path
         ' if a FromFolder is given, the path is returned to this folder - not way down!
-        ' e.g. lastD('C:\test\datei') = 'datei'
-        ' e.g. lastD('C:\test\datei, 'test') = 'test\datei'
+        ' e.g. LastPathName('C:\test\datei') = 'datei'
+        ' e.g. LastPathName('C:\test\datei, 'test') = 'test\datei'
         Dim i As Integer
         Dim ret As String
         Dim pa As Object
@@ -749,7 +747,7 @@ Module modOBVATOSubs
     End Function
 
     Public Function UpOneDir(aPath As String) As String
-        ' Removes last D from path, e.g. UPONEDIR('C:\USR\TEST') returns: C:\USR
+        ' Removes last dir from path, e.g. UPONEDIR('C:\USR\TEST') returns: C:\USR
         Dim i As Integer
         On Error Resume Next
         UpOneDir = ""
@@ -1467,7 +1465,7 @@ Module modOBVATOSubs
     End Function
     Public Function SaveFile(strTitle As String, strPath As String, strFName As String,
                             Optional strExt As String = "", Optional strFilter As String = "") As String
-        ' Simplifies SaveFileD-Calls
+        ' Simplifies SaveFileDialog calls
         Dim SaveFileDialog1 As SaveFileDialog = New SaveFileDialog()
         Dim aDR As System.Windows.Forms.DialogResult
         On Error Resume Next
@@ -1514,7 +1512,7 @@ Module modOBVATOSubs
 
     Public Function OpenFile(strTitle As String, strPath As String, strFName As String,
                                 Optional strExt As String = "", Optional strFilter As String = "") As Object
-        ' Simpifies OpenFileD call
+        ' Simplifies OpenFileDialog calls
         Dim dlgInit As OpenFileDialog = New OpenFileDialog()
         On Error Resume Next
         Control.CheckForIllegalCrossThreadCalls = False
