@@ -37,7 +37,6 @@ Partial Public Class AddinModule
 
         On Error Resume Next
 
-        Dim intMwstMax As Integer
         Dim varMwst As Object
         ' An empty stored list falls back to the defaults, and the first rate becomes the current
         ' one.
@@ -48,7 +47,6 @@ Partial Public Class AddinModule
 
         varMwst = Split(strMwst, "|")
         CurrMwst = varMwst(0)
-        intMwstMax = UBound(varMwst)
 
         rpuMwst.Caption = CurrMwst
         ' Invalidate makes the ribbon fetch the new caption.
@@ -434,7 +432,7 @@ Weiter:
 
     End Sub
 
-    Private Sub rbtnFormelListe_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As Boolean) Handles rbtnFormelnAuflisten.OnClick
+    Private Sub rbtnFormelnAuflisten_OnClick(ByVal sender As System.Object, ByVal control As AddinExpress.MSO.IRibbonControl, ByVal pressed As Boolean) Handles rbtnFormelnAuflisten.OnClick
         On Error Resume Next
 
         Dim rngF As Excel.Range, rngK As Excel.Range

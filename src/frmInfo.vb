@@ -103,7 +103,7 @@ Public Class frmInfo
         runURL("http://www.addin-katalog.example/katalog", ProcessWindowStyle.Maximized, False)
     End Sub
 
-    Private Sub picLogo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblAdr.Click
+    Private Sub lblAdr_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblAdr.Click
         runURL("http://www.dranonia.example", ProcessWindowStyle.Maximized, False)
     End Sub
 
