@@ -360,7 +360,7 @@ Module modOBVATOSubs
         End If
 
         If (sParameters = "" And sDefaultDir = "") Then
-            lReturn = ShellExecuteForExplore(Owner, sOperation, sFile, Nothing, 0, 1)
+            lReturn = ShellExecuteForExplore(Owner, sOperation, sFile, Nothing, 0, SW_SHOWNORMAL)
         Else
             lReturn = ShellExecute(Owner, sOperation, sFile, sParameters, sDefaultDir, eShowCmd)
         End If
