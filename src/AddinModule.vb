@@ -221,6 +221,8 @@ resized:
 
             SwitchRibbonLanguage(adxOBVATORibbonTab, componentResourceManager)
             SwitchRibbonLanguage(adxRibbonGroupXlFT, componentResourceManager)
+            ' The resources hold a fixed VAT caption; the menu keeps showing the rate in use.
+            rpuMwst.Caption = CurrMwst
 
             ' CurrLang 0 selects the German caption, and any other value selects English.
             adxRibbonGroupXlFT.Caption = IIf(CurrLang = eLangID.de, txtTitel_0, txtTitel_1)

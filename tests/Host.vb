@@ -50,6 +50,8 @@ A1 5
         Next
         Dim file = IO.Path.GetTempFileName()
         IO.File.WriteAllText(file, workbook)
+        ' A new session, as Excel starts one, with no options changed yet.
+        MustUpdate = False
         Addin = New AddinModule
         Addin.Connect(App)
         App.Workbooks.Open(file)

@@ -223,6 +223,24 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub LanguageSwitchKeepsTheVatRateShown()
+        Using h As New Host
+            h.Addin.OpenMenu("rpuMwst")
+            h.Addin.ClickControl("rbtnMwst_2")
+            For Each lang In {"Options", "Optionen"}
+                h.Answer(Of frmMain)(Sub(f) f.ucCommOptions.clLanguage.SelectedIndex = 1 - f.ucCommOptions.clLanguage.SelectedIndex)
+                h.Answer(Of frmMain)(Sub(f) f.btnDone.PerformClick())
+                h.Addin.ClickControl("rbtnOptions")
+                Assert.Equal(lang, h.Addin.LabelOf("rbtnOptions"))
+                Assert.Equal("7%", h.Addin.LabelOf("rpuMwst"))
+            Next
+            h.SelectCells("B2")
+            h.Addin.ClickControl("rbtnNettoBrutto")
+            Assert.Equal(107.0, h.Cell("B2").Value)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InfoHelpAndOrder()
         Dim marker = IO.Path.GetTempFileName()
         IO.File.Delete(marker)
