@@ -59,7 +59,7 @@ A1 5
         Dim until = Now.AddSeconds(20)
         While Addin.bgwInitLICCheck.IsBusy AndAlso Now < until
             For Each f In OpenForms().Where(Function(x) x.GetType().Name = "MessageBoxForm")
-                Note(f)
+                If Handled.Add(f) Then Note(f)
                 f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
             Next
             Threading.Thread.Sleep(20)
